@@ -152,6 +152,9 @@ Public Class EasterEgg
         Dim lasegundafoto = xcopy
         lasegundafoto.Name = "Panel1"
         Me.Controls.Add(lasegundafoto)
+        ' Timer1 finds each row's first cube six places back in Controls, so Panel1 must follow
+        ' base_cubos there. .NET's Add moves a control already held to the end; Mono's does not.
+        lasegundafoto.SendToBack()
 
         Timer1.Start()
         Timer3.Start()

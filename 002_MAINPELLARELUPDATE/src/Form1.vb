@@ -15,19 +15,19 @@ Public Class Form1
         ' first, since a scheduled task may start elsewhere.
         System.IO.Directory.SetCurrentDirectory(path)
 
-        If File.Exists("Archivos\Updater\MAIN_PELLAREL_UPDATE.zip") And File.Exists("Archivos\7zip\7za.exe") Then
+        If File.Exists("Archivos/Updater/MAIN_PELLAREL_UPDATE.zip") And File.Exists("Archivos/7zip/7za.exe") Then
             Dim name_PELLAREL As String = "BriteNor"
             ' A running executable is locked on Windows, so the application is killed and awaited
             ' before its files are overwritten.
             Finalizar_EXE_Especifico(name_PELLAREL, True) 'Finaliza cualquier EXE que coincida con el nombre especificado
             'ESTE SCRIPT ESTA DESTINO PARA SOBREESCRIBIR LOS ARCHIVOS QUE SE ENCUENTRAN DENTRO DE LA CARPETA,
-            Dim CARPETA As String = """" + Directory.GetCurrentDirectory() + "\Archivos\Updater\MAIN_PELLAREL_UPDATE.zip" + """"
+            Dim CARPETA As String = """" + Directory.GetCurrentDirectory() + "/Archivos/Updater/MAIN_PELLAREL_UPDATE.zip" + """"
             Dim DESTINO As String = """" + Directory.GetCurrentDirectory() + """"
             ' -y answers every overwrite prompt, since the hidden window has no one to answer it;
             ' -o takes the path with no space after it.
-            EjecutarYEsperar("Archivos\7zip\7za.exe", "-y x " + CARPETA + " -o" + DESTINO)
+            EjecutarYEsperar("Archivos/7zip/7za.exe", "-y x " + CARPETA + " -o" + DESTINO)
             'ELIMINAR UPDATER ZIPPEADO DESPUES DE HACER SU TRABAJO
-            File.Delete("Archivos\Updater\MAIN_PELLAREL_UPDATE.zip")
+            File.Delete("Archivos/Updater/MAIN_PELLAREL_UPDATE.zip")
             'VOLVER A ABRIR MAIN_PELLAREL CUANDO EL UPDATER TERMINE
             Process.Start("BriteNor.exe")
         End If
