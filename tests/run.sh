@@ -9,7 +9,7 @@ runner="$(dotnet nuget locals global-packages -l | sed 's/^[^:]*: *//')xunit.run
 fallo=0
 for proyecto in tests/*/*.*proj; do
     nombre=$(basename "${proyecto%.*}")
-    dotnet build "$proyecto" -c Release -nologo -v q -o "out/tests/$nombre"
-    mono "$runner" "out/tests/$nombre/$nombre.dll" -parallel none -noshadow || fallo=1
+    dotnet build "$proyecto" -c Release -nologo -v q
+    mono "$runner" "$(dirname "$proyecto")/bin/Release/net48/$nombre.dll" -parallel none -noshadow || fallo=1
 done
 exit $fallo

@@ -42,7 +42,7 @@ Partial Public Class Inicio
         ' Habilitado para LEER resultado del comando.
         Livestreamer.StartInfo.RedirectStandardOutput = True
 
-        Livestreamer.StartInfo.FileName = "Archivos\MPV\youtube-dl.exe"
+        Livestreamer.StartInfo.FileName = "Archivos/MPV/youtube-dl.exe"
 
         Dim ADITIONAL_ARGS As String = ""
 
@@ -350,12 +350,12 @@ Partial Public Class Inicio
     Sub Agregar_A_Favoritos(ByVal CODIGO_M3U As String)
 
         'si no existe creamos un nuevo archivo
-        Dim ARCHIVO As String = "Archivos\Favoritos.m3u"
+        Dim ARCHIVO As String = "Archivos/Favoritos.m3u"
 
         Dim CARPETA As String = ARCHIVO
-        If CARPETA.Contains("\") Then
+        If CARPETA.Contains("/") Then
 
-            CARPETA = CARPETA.Remove(CARPETA.LastIndexOf("\"))
+            CARPETA = CARPETA.Remove(CARPETA.LastIndexOf("/"))
 
             If Not Directory.Exists(CARPETA) Then
 
@@ -404,12 +404,12 @@ Partial Public Class Inicio
     Sub Quitar_De_Favoritos(ByVal CODIGO_M3U As String)
 
         'si no existe creamos un nuevo archivo
-        Dim ARCHIVO As String = "Archivos\Favoritos.m3u"
+        Dim ARCHIVO As String = "Archivos/Favoritos.m3u"
 
         Dim CARPETA As String = ARCHIVO
-        If CARPETA.Contains("\") Then
+        If CARPETA.Contains("/") Then
 
-            CARPETA = CARPETA.Remove(CARPETA.LastIndexOf("\"))
+            CARPETA = CARPETA.Remove(CARPETA.LastIndexOf("/"))
 
             If Not Directory.Exists(CARPETA) Then
 
@@ -497,7 +497,7 @@ Partial Public Class Inicio
     Function Obtener_URL_Historial(Optional QuitarArgumentosManejoInterno As Boolean = True) As String
         On Error Resume Next
 
-        Dim RESULTADO As String = Historial_Navegacion.Items(Historial_Navegacion.Items.Count - 1).remove(0, Historial_Navegacion.Items(Historial_Navegacion.Items.Count - 1).indexof(",PELLAREL_HISTORY_URL://") + 19)
+        Dim RESULTADO As String = Historial_Navegacion.Items(Historial_Navegacion.Items.Count - 1).remove(0, Historial_Navegacion.Items(Historial_Navegacion.Items.Count - 1).indexof(",PELLAREL_HISTORY_URL://") + ",PELLAREL_HISTORY_URL://".Length)
 
         If QuitarArgumentosManejoInterno = True Then
 

@@ -10,8 +10,8 @@ Partial Public Class Inicio
         ' A failing statement, such as a download or an unreadable image, is skipped and the pass
         ' continues. The timer is still switched off at the end.
         On Error Resume Next
-        Dim Cache_Logos As String = Leer_Settings(url_trabajo_app & "\Archivos\Opciones.PELLAREL", "PELLAREL_SAVE_EXT_LOGOS")
-        Dim Logos_Descarga_Activada As String = Leer_Settings(url_trabajo_app & "\Archivos\Opciones.PELLAREL", "PELLAREL_EXT_LOGOS")
+        Dim Cache_Logos As String = Leer_Settings(url_trabajo_app & "/Archivos/Opciones.PELLAREL", "PELLAREL_SAVE_EXT_LOGOS")
+        Dim Logos_Descarga_Activada As String = Leer_Settings(url_trabajo_app & "/Archivos/Opciones.PELLAREL", "PELLAREL_EXT_LOGOS")
         Dim startln As Integer = VisorListasPublico.Controls.Count - 1
         Dim endln As Integer = 0
         Dim cyclestep As Integer = -1
@@ -57,10 +57,10 @@ Partial Public Class Inicio
 
 
                 If Requiere_Descarga And Logos_Descarga_Activada = "Habilitado" Then
-                    Dim ExternalLogoCacheFolder As String = url_trabajo_app & "\Logos\Externos"
+                    Dim ExternalLogoCacheFolder As String = url_trabajo_app & "/Logos/Externos"
                     ' The cache name is the MD5 of the URL, so the same URL always maps to the
                     ' same file. While caching is on, it is downloaded only once.
-                    Dim ExternalLogoCacheFile As String = ExternalLogoCacheFolder & "\" & GetMD5Hash(Logo) & ".jpg"
+                    Dim ExternalLogoCacheFile As String = ExternalLogoCacheFolder & "/" & GetMD5Hash(Logo) & ".jpg"
                     IO.Directory.CreateDirectory(ExternalLogoCacheFolder)
 
                     If Not IO.File.Exists(ExternalLogoCacheFile) Then
@@ -91,7 +91,7 @@ Partial Public Class Inicio
                 If Requiere_Descarga = False Then
                     ' Names outside the working folder are taken as relative to the Logos folder.
                     ' For example, "canal.png" is read from url_trabajo_app\Logos\canal.png.
-                    If Logo.StartsWith(url_trabajo_app) = False Then Logo = url_trabajo_app & "\Logos\" & Logo
+                    If Logo.StartsWith(url_trabajo_app) = False Then Logo = url_trabajo_app & "/Logos/" & Logo
                     Dim LogoFileInfo As New IO.FileInfo(Logo)
                     Dim LogoLength As Long = LogoFileInfo.Length
 
@@ -167,29 +167,29 @@ Partial Public Class Inicio
 
         If IO.File.Exists(Ruta) Then
             If Ruta.ToLower.EndsWith(".dll") Then
-                ' The folder name is the text after the last "PELLAREL_PLUGIN_" (11 characters),
+                ' The folder name is the text after the last "PELLAREL_PLUGIN_",
                 ' upper-cased and without its extension. For example, "PELLAREL_PLUGIN_tv_es.dll"
                 ' installs as Plugins\TV_ES\Plugin.dll and replaces any file already there. Ruta
                 ' must contain that prefix.
-                Dim Rutadestino As String = url_trabajo_app & "\Plugins\" & Ruta.Remove(0, Ruta.LastIndexOf("PELLAREL_PLUGIN_") + 11).ToUpper.Replace(".DLL", "")
+                Dim Rutadestino As String = url_trabajo_app & "/Plugins/" & Ruta.Remove(0, Ruta.LastIndexOf("PELLAREL_PLUGIN_") + "PELLAREL_PLUGIN_".Length).ToUpper.Replace(".DLL", "")
                 IO.Directory.CreateDirectory(Rutadestino)
-                My.Computer.FileSystem.MoveFile(Ruta, Rutadestino & "\Plugin.dll", True)
-                Detectado = Rutadestino & "\Plugin.dll"
+                My.Computer.FileSystem.MoveFile(Ruta, Rutadestino & "/Plugin.dll", True)
+                Detectado = Rutadestino & "/Plugin.dll"
             End If
             If Ruta.ToLower.EndsWith(".exe") Then
-                Dim Rutadestino As String = url_trabajo_app & "\Plugins\" & Ruta.Remove(0, Ruta.LastIndexOf("PELLAREL_PLUGIN_") + 11).ToUpper.Replace(".EXE", "")
+                Dim Rutadestino As String = url_trabajo_app & "/Plugins/" & Ruta.Remove(0, Ruta.LastIndexOf("PELLAREL_PLUGIN_") + "PELLAREL_PLUGIN_".Length).ToUpper.Replace(".EXE", "")
                 IO.Directory.CreateDirectory(Rutadestino)
-                My.Computer.FileSystem.MoveFile(Ruta, Rutadestino & "\Plugin.exe", True)
-                Detectado = Rutadestino & "\Plugin.exe"
+                My.Computer.FileSystem.MoveFile(Ruta, Rutadestino & "/Plugin.exe", True)
+                Detectado = Rutadestino & "/Plugin.exe"
             End If
 
             If Ruta.ToLower.EndsWith(".zip") Then
-                Dim Rutadestino As String = url_trabajo_app & "\Plugins\" & Ruta.Remove(0, Ruta.LastIndexOf("PELLAREL_PLUGIN_") + 11).ToUpper.Replace(".ZIP", "")
+                Dim Rutadestino As String = url_trabajo_app & "/Plugins/" & Ruta.Remove(0, Ruta.LastIndexOf("PELLAREL_PLUGIN_") + "PELLAREL_PLUGIN_".Length).ToUpper.Replace(".ZIP", "")
                 IO.Directory.CreateDirectory(Rutadestino)
                 DescomprimirArchivoZIP(Ruta, Rutadestino)
                 IO.File.Delete(Ruta)
-                Dim exe As String = Rutadestino & "\Plugin.exe"
-                Dim dll As String = Rutadestino & "\Plugin.dll"
+                Dim exe As String = Rutadestino & "/Plugin.exe"
+                Dim dll As String = Rutadestino & "/Plugin.dll"
 
                 ' An executable wins over a library. When the archive holds no Plugin.exe, the
                 ' library path is returned whether or not one was extracted.
@@ -219,9 +219,9 @@ Partial Public Class Inicio
     Private Function Desinstalar_Plugin(NOMBRE_CORTO_PLUGIN As String)
 
         Dim Texto = NOMBRE_CORTO_PLUGIN
-        Texto = Texto.Remove(0, Texto.IndexOf("PELLAREL_PLUGIN_") + 11)
+        Texto = Texto.Remove(0, Texto.IndexOf("PELLAREL_PLUGIN_") + "PELLAREL_PLUGIN_".Length)
         Texto = Texto.Replace("://INICIO://SAFE", "")
-        Texto = url_trabajo_app & "\Plugins\" & Texto
+        Texto = url_trabajo_app & "/Plugins/" & Texto
         If IO.Directory.Exists(Texto) Then
             IO.Directory.Delete(Texto, True)
         Else
@@ -264,7 +264,7 @@ Partial Public Class Inicio
                 .StandardOutputEncoding = System.Text.Encoding.UTF8
                 .StandardErrorEncoding = System.Text.Encoding.UTF8
                 ' The helper path is relative, so it is resolved against the current directory.
-                .FileName = "Archivos\" & "PELLAREL_PLUGINS_PARSER.exe"
+                .FileName = "Archivos/" & "PELLAREL_PLUGINS_PARSER.exe"
                 .Arguments = "-LOCATION=" & Chr(34) & PLUGIN_RUTA & Chr(34) & " -ACTION=" & Chr(34) & PLUGIN_ACCION & Chr(34)
                 .RedirectStandardOutput = True
                 .RedirectStandardError = True
@@ -350,10 +350,10 @@ Partial Public Class Inicio
         Dim FULLSEARCH_LISTA_ACTUAL_SELECCIONADA As Boolean = False
         If Comando.Contains("[PELLAREL_LIST_SELECTED_CATEGORY]") Then
             CATEGORIA_LISTA_ACTUAL_SELECCIONADA = True
-            ' 28 here and 30 below are the lengths of the opening tags. The markers are stripped
+            ' Each value starts after its opening tag. The markers are stripped
             ' so the helper receives only the bare command, and their values are kept in the
             ' viewer tag.
-            Dim CATEGORIA_ACTUAL As String = Comando.Remove(0, Comando.IndexOf("[PELLAREL_LIST_SELECTED_CATEGORY]") + 28)
+            Dim CATEGORIA_ACTUAL As String = Comando.Remove(0, Comando.IndexOf("[PELLAREL_LIST_SELECTED_CATEGORY]") + "[PELLAREL_LIST_SELECTED_CATEGORY]".Length)
             CATEGORIA_ACTUAL = CATEGORIA_ACTUAL.Remove(CATEGORIA_ACTUAL.IndexOf("[/PELLAREL_LIST_SELECTED_CATEGORY]"))
             Agregar_TAG_Item(VisorListasPublico.Tag, "CATEGORIA_LISTA_ACTUAL_SELECCIONADA", CATEGORIA_ACTUAL)
 
@@ -362,7 +362,7 @@ Partial Public Class Inicio
 
         If Comando.Contains("[PELLAREL_LIST_SELECTED_FULLSEARCH]") Then
             FULLSEARCH_LISTA_ACTUAL_SELECCIONADA = True
-            Dim FULLSEARCH_ACTUAL As String = Comando.Remove(0, Comando.IndexOf("[PELLAREL_LIST_SELECTED_FULLSEARCH]") + 30)
+            Dim FULLSEARCH_ACTUAL As String = Comando.Remove(0, Comando.IndexOf("[PELLAREL_LIST_SELECTED_FULLSEARCH]") + "[PELLAREL_LIST_SELECTED_FULLSEARCH]".Length)
             FULLSEARCH_ACTUAL = FULLSEARCH_ACTUAL.Remove(FULLSEARCH_ACTUAL.IndexOf("[/PELLAREL_LIST_SELECTED_FULLSEARCH]"))
             Agregar_TAG_Item(VisorListasPublico.Tag, "FULLSEARCH_LISTA_ACTUAL_SELECCIONADA", FULLSEARCH_ACTUAL)
 
@@ -386,7 +386,7 @@ Partial Public Class Inicio
 
             'Instalar plugins
 
-            Dim Missing_Plugins As String() = IO.Directory.GetFiles(url_trabajo_app & "\Plugins\", "PELLAREL_PLUGIN_*", IO.SearchOption.TopDirectoryOnly)
+            Dim Missing_Plugins As String() = IO.Directory.GetFiles(url_trabajo_app & "/Plugins/", "PELLAREL_PLUGIN_*", IO.SearchOption.TopDirectoryOnly)
 
             ' Loose PELLAREL_PLUGIN_ files in the Plugins root are moved into their folders first, so
             ' the listing below sees them.
@@ -396,30 +396,30 @@ Partial Public Class Inicio
 
             Dim listateporal As String = "#EXTM3U" & Chr(13) & Chr(10)
 
-            Dim TXT As String = Leer_Settings_THREADSAFE("Archivos\" & "Opciones.PELLAREL", "MOSTRAR_PLUGINS_OCULTOS")
+            Dim TXT As String = Leer_Settings_THREADSAFE("Archivos/" & "Opciones.PELLAREL", "MOSTRAR_PLUGINS_OCULTOS")
 
-            Dim PluginsINSTALADOS As String() = IO.Directory.GetDirectories(url_trabajo_app & "\Plugins\", "*", IO.SearchOption.TopDirectoryOnly)
+            Dim PluginsINSTALADOS As String() = IO.Directory.GetDirectories(url_trabajo_app & "/Plugins/", "*", IO.SearchOption.TopDirectoryOnly)
 
             For Each Plugin In PluginsINSTALADOS
 
                 Dim RutaEjecutable As String = ""
 
                 ' A folder holding both Plugin.exe and Plugin.dll keeps only the exe.
-                If IO.File.Exists(Plugin & "\Plugin.exe") Then
-                    BorrarSiExiste(Plugin & "\Plugin.dll")
+                If IO.File.Exists(Plugin & "/Plugin.exe") Then
+                    BorrarSiExiste(Plugin & "/Plugin.dll")
 
-                    RutaEjecutable = Plugin & "\Plugin.exe"
+                    RutaEjecutable = Plugin & "/Plugin.exe"
                 Else
-                    RutaEjecutable = Plugin & "\Plugin.dll"
+                    RutaEjecutable = Plugin & "/Plugin.dll"
                 End If
 
                 If IO.File.Exists(RutaEjecutable) Then
 
-                    Dim NOMBRE_DIRECTORIO As String = Plugin.Remove(0, Plugin.LastIndexOf("\") + 1)
+                    Dim NOMBRE_DIRECTORIO As String = Plugin.Remove(0, Plugin.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
 
                     Dim Plugin_Detectado As String = ""
-                    Dim Plugin_LastWriteCache As String = Plugin & "\PLUGIN_NAME.txt"
-                    Dim Plugin_LastWriteUTC As String = Plugin & "\PLUGIN_LASTWRITE.txt"
+                    Dim Plugin_LastWriteCache As String = Plugin & "/PLUGIN_NAME.txt"
+                    Dim Plugin_LastWriteUTC As String = Plugin & "/PLUGIN_LASTWRITE.txt"
 
                     Dim LastWriteUTC As String = LeerSiExiste(Plugin_LastWriteUTC)
 
@@ -475,13 +475,13 @@ Partial Public Class Inicio
 
         toolstriplabel5.Tag = "PLUGIN_STATE"
         Me.Invoke(New dlgTimerEnable(AddressOf TimerEnable), Requisador_VisorEstadoPlugins, True)
-        Dim Base As String = PLUGIN_ACTIVO_RUTA.Remove(PLUGIN_ACTIVO_RUTA.LastIndexOf("\"))
+        Dim Base As String = PLUGIN_ACTIVO_RUTA.Remove(PLUGIN_ACTIVO_RUTA.LastIndexOf("/"))
         ' Any PELLAREL_PLUGIN_ file for the active plugin's folder that was dropped into Plugins is
         ' installed first. The .zip is tried last, so when several exist its result becomes the
         ' active path.
-        Instalar_Plugin(url_trabajo_app & "\Plugins\PELLAREL_PLUGIN_" & Base.Remove(0, Base.LastIndexOf("\") + 1) & ".dll", True)
-        Instalar_Plugin(url_trabajo_app & "\Plugins\PELLAREL_PLUGIN_" & Base.Remove(0, Base.LastIndexOf("\") + 1) & ".exe", True)
-        Instalar_Plugin(url_trabajo_app & "\Plugins\PELLAREL_PLUGIN_" & Base.Remove(0, Base.LastIndexOf("\") + 1) & ".zip", True)
+        Instalar_Plugin(url_trabajo_app & "/Plugins/PELLAREL_PLUGIN_" & Base.Remove(0, Base.LastIndexOf("/") + 1) & ".dll", True)
+        Instalar_Plugin(url_trabajo_app & "/Plugins/PELLAREL_PLUGIN_" & Base.Remove(0, Base.LastIndexOf("/") + 1) & ".exe", True)
+        Instalar_Plugin(url_trabajo_app & "/Plugins/PELLAREL_PLUGIN_" & Base.Remove(0, Base.LastIndexOf("/") + 1) & ".zip", True)
 
         If IO.File.Exists(PLUGIN_ACTIVO_RUTA) = False Then
             CambiarVisibilidadObjeto_THREADSAFE(toolstrip3, False)
@@ -544,8 +544,8 @@ Partial Public Class Inicio
                 If BW_EPG.IsBusy = False Then
 
                     XML_Reader.Close()
-                    IO.File.WriteAllText(url_trabajo_app & "\EPG\" & "PELLAREL_TEMP_EPG_PLUGIN", RESPUESTA_PLUGIN, Encoding.UTF8)
-                    BW_EPG.RunWorkerAsync(url_trabajo_app & "\EPG\" & "PELLAREL_TEMP_EPG_PLUGIN")
+                    IO.File.WriteAllText(url_trabajo_app & "/EPG/" & "PELLAREL_TEMP_EPG_PLUGIN", RESPUESTA_PLUGIN, Encoding.UTF8)
+                    BW_EPG.RunWorkerAsync(url_trabajo_app & "/EPG/" & "PELLAREL_TEMP_EPG_PLUGIN")
                     Exit Sub
                 End If
             Else
@@ -598,7 +598,7 @@ Partial Public Class Inicio
                   Sub()
                       ' DownloadFileAsync only starts the download. This returns before the
                       ' download finishes.
-                      Descargador_HTML.DownloadFileAsync(URL, DESTINO)
+                      Descargador_HTML.DownloadFileAsync(New Uri(URL), DESTINO)
                   End Sub))
 
         Return Nothing

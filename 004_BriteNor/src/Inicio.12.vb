@@ -54,11 +54,11 @@ Partial Public Class Inicio
             ' The flag is cleared below, so this block runs at most once per launched update
             ' check, and only after the updater's FULL_INSTALLED file exists.
             If INITIAL_UPDATES_CHECK_LAUNCHED = True Then
-                If File.Exists("Archivos\Updater\FULL_INSTALLED") Then
+                If File.Exists("Archivos/Updater/FULL_INSTALLED") Then
                     INITIAL_UPDATES_CHECK_LAUNCHED = False
                     Cancelar_Tarea_THREADSAFE()
                     BW_Plugins.CancelImmediately()
-                    Dim USERCONFIG_ULTIMA_CATEGORIA_VISITADA = Leer_Settings("Archivos\Opciones.PELLAREL", "ULTIMA_CATEGORIA_VISITADA")
+                    Dim USERCONFIG_ULTIMA_CATEGORIA_VISITADA = Leer_Settings("Archivos/Opciones.PELLAREL", "ULTIMA_CATEGORIA_VISITADA")
                     For Each ControlEnumerado As Control In Panel3.Controls
                         ' Controls named ANCLAJE_ get no category handler. Every other control in
                         ' the navigation bar reacts to MouseUp.
@@ -211,7 +211,7 @@ Partial Public Class Inicio
             Dim URL_Busqueda_SinArgs = ObtenerURLSinArgumentos(Obtener_URL_Historial(True))
             ' The Button4 category is searched as the favourites list.
             If URL_Busqueda_SinArgs = "PELLAREL_CATEGORY_BROWSE://Button4" Then _
-                URL_Busqueda_SinArgs = "PELLAREL_LIST_BROWSE://Archivos\Favoritos.m3u"
+                URL_Busqueda_SinArgs = "PELLAREL_LIST_BROWSE://Archivos/Favoritos.m3u"
             ' The search term travels inside the URL, between the FULLSEARCH tags.
             If String.IsNullOrEmpty(TextBox1.Text) = False Then _
                 URL_Busqueda_SinArgs &= "[PELLAREL_LIST_SELECTED_FULLSEARCH]" & TextBox1.Text & "[/PELLAREL_LIST_SELECTED_FULLSEARCH]"

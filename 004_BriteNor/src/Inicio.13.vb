@@ -232,7 +232,7 @@ Partial Public Class Inicio
         Dim FilesDragged() As String = e.Data.GetData(DataFormats.FileDrop)
         For Each File As String In FilesDragged
             'Replico Archivos/NEW_PELLAREL_TASK.PELLAREL
-            System.IO.File.WriteAllText("Archivos\NEW_PELLAREL_TASK.PELLAREL", File, System.Text.Encoding.UTF8)
+            System.IO.File.WriteAllText("Archivos/NEW_PELLAREL_TASK.PELLAREL", File, System.Text.Encoding.UTF8)
             ' One task file holds one command, so the other files are ignored.
             Exit For
         Next
@@ -262,11 +262,11 @@ Partial Public Class Inicio
             'Si la lista no está inicializando
             If reproductor_esta_cargando = False And Descargador_HTML.IsBusy = False And BW_Plugins.IsBusy = False And BW_CargarCodigo_Lista.IsBusy = False Then
                 'Si existe un archivo nuevo
-                If System.IO.File.Exists("Archivos\NEW_PELLAREL_TASK.PELLAREL") Then
+                If System.IO.File.Exists("Archivos/NEW_PELLAREL_TASK.PELLAREL") Then
                     'Leemos el nuevo archivo
-                    Dim ARCHIVO_TEXTPLAIN_COMANDO As String = System.IO.File.ReadAllText("Archivos\NEW_PELLAREL_TASK.PELLAREL", System.Text.Encoding.UTF8)
+                    Dim ARCHIVO_TEXTPLAIN_COMANDO As String = System.IO.File.ReadAllText("Archivos/NEW_PELLAREL_TASK.PELLAREL", System.Text.Encoding.UTF8)
                     'BORRAMOS EL ARCHIVO
-                    BorrarSiExiste("Archivos\NEW_PELLAREL_TASK.PELLAREL")
+                    BorrarSiExiste("Archivos/NEW_PELLAREL_TASK.PELLAREL")
                     AdministrarTareaComandoPELLAREL(ARCHIVO_TEXTPLAIN_COMANDO)
                 End If
             End If

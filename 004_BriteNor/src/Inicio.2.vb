@@ -10,7 +10,7 @@ Imports System.Math
 
 Partial Public Class Inicio
     Inherits System.Windows.Forms.Form
-    Public Shared url_trabajo_app As String
+    Public Shared url_trabajo_app As String = Application.StartupPath
 
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
@@ -63,7 +63,7 @@ Partial Public Class Inicio
         End If
         Dim NEW_Task_Wake As String = Environment.GetCommandLineArgs(1)
         If Not String.IsNullOrEmpty(NEW_Task_Wake) Then
-            File.WriteAllText("Archivos\NEW_PELLAREL_TASK.PELLAREL", NEW_Task_Wake, System.Text.Encoding.UTF8)
+            File.WriteAllText("Archivos/NEW_PELLAREL_TASK.PELLAREL", NEW_Task_Wake, System.Text.Encoding.UTF8)
         End If
         '// Soporte de Opciones.PELLAREL actualizando desde la versión 6
         Cambiar_Color_Aplicacion("Original")
@@ -73,7 +73,7 @@ Partial Public Class Inicio
         ' on the next start.
         Dim ultimaversion As Integer = 6
         Dim continuar As Boolean = True
-        Dim version As String = LeerSiExiste("Archivos\Opciones_RESET.PELLAREL")
+        Dim version As String = LeerSiExiste("Archivos/Opciones_RESET.PELLAREL")
         If IsNumeric(version) Then
             If CType(version, Integer) >= ultimaversion Then
                 continuar = False
@@ -82,18 +82,18 @@ Partial Public Class Inicio
         If continuar Then
             ' File.Copy does not overwrite. If the backup already exists this line fails and is
             ' skipped, but the delete below still runs.
-            System.IO.File.Copy("Archivos\Opciones.PELLAREL", "Archivos\Opciones_BACKUP_" & ultimaversion & ".PELLAREL")
-            BorrarSiExiste("Archivos\Opciones.PELLAREL")
-            System.IO.File.WriteAllText("Archivos\Opciones_RESET.PELLAREL", ultimaversion)
+            System.IO.File.Copy("Archivos/Opciones.PELLAREL", "Archivos/Opciones_BACKUP_" & ultimaversion & ".PELLAREL")
+            BorrarSiExiste("Archivos/Opciones.PELLAREL")
+            System.IO.File.WriteAllText("Archivos/Opciones_RESET.PELLAREL", ultimaversion)
         End If
         Dim pantalla_actual As Screen = Screen.FromControl(Me)
         ' Two thirds of the working area, e.g. 1920x1080 gives 1280x720.
         Width = pantalla_actual.WorkingArea.Width / 1.5
         Height = pantalla_actual.WorkingArea.Height / 1.5
         CenterToScreen()
-        Dim Custom_Color_Setting_key As String = Leer_Settings("Archivos\Opciones.PELLAREL", "PELLAREL_GENERIC_ICONS_COLOR")
+        Dim Custom_Color_Setting_key As String = Leer_Settings("Archivos/Opciones.PELLAREL", "PELLAREL_GENERIC_ICONS_COLOR")
         MANEJAR_COLOR_ICONOS_GENERICOS_BYSETTINGS(Custom_Color_Setting_key)
-        Dim SEARCH_WINDOWSTATE = Leer_Settings("Archivos\Opciones.PELLAREL", "PELLAREL_ESTADO_INICIAL")
+        Dim SEARCH_WINDOWSTATE = Leer_Settings("Archivos/Opciones.PELLAREL", "PELLAREL_ESTADO_INICIAL")
         If SEARCH_WINDOWSTATE = "Maximizado" Then
             WindowState = FormWindowState.Maximized
         End If
@@ -109,29 +109,29 @@ Partial Public Class Inicio
                 System.IO.File.Delete("MAIN_PELLAREL_UPDATE.exe")
                 EVITAR_DIALOGO_CONFIRMACION_DESCARGA_COMPONENTES_EXTERNOS = True
                 ' Writes a fixed past value as the last update check.
-                Escribir_Settings("Archivos\Opciones.PELLAREL", "AUTO_UPDATES_LASTCHECK", "01/01/1980")
-                Dim VERSION_LOCALX As String = File.ReadAllText("Archivos\Updater\BriteNor", System.Text.Encoding.UTF8)
+                Escribir_Settings("Archivos/Opciones.PELLAREL", "AUTO_UPDATES_LASTCHECK", "01/01/1980")
+                Dim VERSION_LOCALX As String = File.ReadAllText("Archivos/Updater/BriteNor", System.Text.Encoding.UTF8)
                 If Not String.IsNullOrEmpty(VERSION_LOCALX) Then MostrarAvisoBarraNotificaciones("Aviso", "Compilacion actualizada a la version " & VERSION_LOCALX, ToolTipIcon.Info, 3000)
             End If
             ' Each helper is stopped, deleted and rewritten from resources, so the copy on disk
             ' always matches the embedded one.
             Finalizar_EXE_Especifico("PELLAREL_PLUGINS_PARSER", True)
-            BorrarSiExiste("Archivos\PELLAREL_PLUGINS_PARSER.exe")
-            If Not File.Exists("Archivos\PELLAREL_PLUGINS_PARSER.exe") Then System.IO.File.WriteAllBytes("Archivos\PELLAREL_PLUGINS_PARSER.exe", My.Resources.PELLAREL_PLUGINS_PARSER)
-            If File.Exists("Archivos\PELLAREL_PLUGINS_PARSER.exe") Then FileUnblocker.UnblockFile("Archivos\PELLAREL_PLUGINS_PARSER.exe")
+            BorrarSiExiste("Archivos/PELLAREL_PLUGINS_PARSER.exe")
+            If Not File.Exists("Archivos/PELLAREL_PLUGINS_PARSER.exe") Then System.IO.File.WriteAllBytes("Archivos/PELLAREL_PLUGINS_PARSER.exe", My.Resources.PELLAREL_PLUGINS_PARSER)
+            If File.Exists("Archivos/PELLAREL_PLUGINS_PARSER.exe") Then FileUnblocker.UnblockFile("Archivos/PELLAREL_PLUGINS_PARSER.exe")
             Finalizar_EXE_Especifico("PELLAREL_CONSOLE_KILLER", True)
-            BorrarSiExiste("Archivos\PELLAREL_CONSOLE_KILLER.exe")
-            If Not File.Exists("Archivos\PELLAREL_CONSOLE_KILLER.exe") Then System.IO.File.WriteAllBytes("Archivos\PELLAREL_CONSOLE_KILLER.exe", My.Resources.PELLAREL_CONSOLE_KILLER)
-            If File.Exists("Archivos\PELLAREL_CONSOLE_KILLER.exe") Then FileUnblocker.UnblockFile("Archivos\PELLAREL_CONSOLE_KILLER.exe")
-            If Not File.Exists("Archivos\7zip\7za.exe") Then
+            BorrarSiExiste("Archivos/PELLAREL_CONSOLE_KILLER.exe")
+            If Not File.Exists("Archivos/PELLAREL_CONSOLE_KILLER.exe") Then System.IO.File.WriteAllBytes("Archivos/PELLAREL_CONSOLE_KILLER.exe", My.Resources.PELLAREL_CONSOLE_KILLER)
+            If File.Exists("Archivos/PELLAREL_CONSOLE_KILLER.exe") Then FileUnblocker.UnblockFile("Archivos/PELLAREL_CONSOLE_KILLER.exe")
+            If Not File.Exists("Archivos/7zip/7za.exe") Then
                 System.IO.File.WriteAllBytes("TEMP_7zip.zip", My.Resources._7zip)
-                DescomprimirArchivoZIP("TEMP_7zip.zip", Directory.GetCurrentDirectory & "\Archivos")
+                DescomprimirArchivoZIP("TEMP_7zip.zip", Directory.GetCurrentDirectory & "/Archivos")
                 System.IO.File.Delete("TEMP_7zip.zip")
             End If
             ' The presence of 7za.exe is the only test that extraction worked. Without it the
             ' program exits.
-            If File.Exists("Archivos\7zip\7za.exe") Then
-                FileUnblocker.UnblockFile("Archivos\7zip\7za.exe")
+            If File.Exists("Archivos/7zip/7za.exe") Then
+                FileUnblocker.UnblockFile("Archivos/7zip/7za.exe")
             Else
                 MsgBox("Verifica tener instalado .NET Framework 4.5 o superior.", MsgBoxStyle.Critical, "Error")
                 Application.Exit()
@@ -142,10 +142,10 @@ Partial Public Class Inicio
             ' The steps above already write into Archivos, so they rely on it existing before this
             ' line.
             Directory.CreateDirectory("Archivos")
-            System.IO.File.WriteAllBytes("Archivos\MaterialIcons-Regular.ttf", My.Resources.MaterialIcons_Regular)
+            System.IO.File.WriteAllBytes("Archivos/MaterialIcons-Regular.ttf", My.Resources.MaterialIcons_Regular)
             ' Families(0) assumes this font is the first family added to the collection.
-            CONTENEDOR_FUENTES_CUSTOM.AddFontFile("Archivos\MaterialIcons-Regular.ttf")
-            toolstriplabel6.Font = New Font(CONTENEDOR_FUENTES_CUSTOM.Families(0), 25, FontStyle.Regular)
+            CONTENEDOR_FUENTES_CUSTOM.AddFontFile("Archivos/MaterialIcons-Regular.ttf")
+            toolstriplabel6.Font = New Font(New FontFamily(CONTENEDOR_FUENTES_CUSTOM.Families(0).Name), 25, FontStyle.Regular)
             ' HtmlDecode turns the hex entity into a single character, which the icon font draws
             ' as a glyph.
             toolstriplabel6.Text = WebUtility.HtmlDecode("&#xE8FB;")
@@ -204,7 +204,7 @@ Partial Public Class Inicio
             TextBox1.Enabled = False
             ' Called by hand with Nothing arguments to apply the layout once.
             Inicio_SizeChanged(Nothing, Nothing)
-            If File.Exists("Archivos\Updater\BriteNor") Then version_compilacion = File.ReadAllText("Archivos\Updater\BriteNor", System.Text.Encoding.UTF8)
+            If File.Exists("Archivos/Updater/BriteNor") Then version_compilacion = File.ReadAllText("Archivos/Updater/BriteNor", System.Text.Encoding.UTF8)
             Directory.CreateDirectory("Logos")
             Directory.CreateDirectory("Listas")
             Directory.CreateDirectory("Plugins")
@@ -219,20 +219,20 @@ Partial Public Class Inicio
             AddHandler Me.LostFocus, AddressOf FixedFocusVisorListasPublico
             Requisador_MejoradorAparienciaPestañas.Start()
             ActualizarArchivadoBarraNavegacion()
-            If Leer_Settings("Archivos\Opciones.PELLAREL", "PELLAREL_AUTOAJUSTAR_BARRA_NAVEGACION") = "Habilitado" Then Ocultador_ScrollNavegacion.Start()
+            If Leer_Settings("Archivos/Opciones.PELLAREL", "PELLAREL_AUTOAJUSTAR_BARRA_NAVEGACION") = "Habilitado" Then Ocultador_ScrollNavegacion.Start()
             If Not DEBUG_MODE_ACTIVO Then
                 '//// Componentes para Descarga
                 BorrarSiExiste("PELLAREL Updater.exe")
-                BorrarSiExiste("Plugins\PELLAREL_PLUGIN_UPDATER.dll")
-                BorrarSiExiste("Plugins\PELLAREL_PLUGIN_UPDATER.exe")
-                System.IO.File.WriteAllBytes("Plugins\PELLAREL_PLUGIN_UPDATER.exe", My.Resources.PELLAREL_PLUGIN_UPDATER)
+                BorrarSiExiste("Plugins/PELLAREL_PLUGIN_UPDATER.dll")
+                BorrarSiExiste("Plugins/PELLAREL_PLUGIN_UPDATER.exe")
+                System.IO.File.WriteAllBytes("Plugins/PELLAREL_PLUGIN_UPDATER.exe", My.Resources.PELLAREL_PLUGIN_UPDATER)
             End If
             '//// Componentes opcionales
-            Cambiar_Color_Aplicacion(Leer_Settings("Archivos\Opciones.PELLAREL", "PELLAREL_APP_COLOR"))
+            Cambiar_Color_Aplicacion(Leer_Settings("Archivos/Opciones.PELLAREL", "PELLAREL_APP_COLOR"))
             Actualizar_BackgroundImageLayout_VisorListasPublico()
             Actualizar_BackgroundImage_VisorListasPublico()
-            Desbloquear_Todos_Los_EXE(url_trabajo_app & "\Archivos")
-            Desbloquear_Todos_Los_EXE(url_trabajo_app & "\Plugins")
+            Desbloquear_Todos_Los_EXE(url_trabajo_app & "/Archivos")
+            Desbloquear_Todos_Los_EXE(url_trabajo_app & "/Plugins")
             Precargar_Streamlink()
             Requisador_Procesos_Reproduccion.Start()
             AgregarPestaña("Inicio")
@@ -240,7 +240,7 @@ Partial Public Class Inicio
             HABILITAR_ULTIMA_PESTAÑA_CLICKEADA_TextChanged = True
             ULTIMA_PESTAÑA_CLICKEADA_TextChanged(Nothing, Nothing)
             WAITER_NUEVA_TAREA.Start()
-            Dim ULTIMA_CATEGORIA_VISITADA = Leer_Settings("Archivos\Opciones.PELLAREL", "ULTIMA_CATEGORIA_VISITADA")
+            Dim ULTIMA_CATEGORIA_VISITADA = Leer_Settings("Archivos/Opciones.PELLAREL", "ULTIMA_CATEGORIA_VISITADA")
             For Each _Control As Control In Panel3.Controls
                 ' Controls named "ANCLAJE_..." get no click handler. Every control whose Text
                 ' matches the saved category gets a synthetic left click; if none matches, none is
@@ -257,14 +257,14 @@ Partial Public Class Inicio
     Public Function Precargar_Streamlink()
         '// Esto a veces demora un poco, si la pc es lenta, se nota.
         Dim TIGRA As New Process
-        TIGRA.StartInfo.FileName = "Archivos\Python\Python.exe"
-        TIGRA.StartInfo.Arguments = url_trabajo_app & "\Archivos\Streamlink\Streamlink.py http://example.com"
+        TIGRA.StartInfo.FileName = "Archivos/Python/Python.exe"
+        TIGRA.StartInfo.Arguments = url_trabajo_app & "/Archivos/Streamlink/Streamlink.py http://example.com"
         TIGRA.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
         TIGRA.StartInfo.CreateNoWindow = True
         TIGRA.Start()
     End Function
     ''' <summary>
-    ''' Empty or Nothing leaves the color unchanged. "PELLAREL_CUSTOM_COLOR_" is 17 characters long, e.g.
+    ''' Empty or Nothing leaves the color unchanged. The number follows "PELLAREL_CUSTOM_COLOR_", e.g.
     ''' "PELLAREL_CUSTOM_COLOR_-16777216" gives opaque black. Text after the prefix that is not a number
     ''' raises an exception to the caller.
     ''' </summary>
@@ -272,7 +272,7 @@ Partial Public Class Inicio
         If Not String.IsNullOrEmpty(Color_Setting) Then
             If Color_Setting = "Original" Then COLOR_ICONOS_GENERICOS = Color.FromArgb(-786310)
             If Color_Setting.StartsWith("PELLAREL_CUSTOM_COLOR_") Then
-                Dim valor_push As String = Color_Setting.Remove(0, Color_Setting.IndexOf("PELLAREL_CUSTOM_COLOR_") + 17)
+                Dim valor_push As String = Color_Setting.Remove(0, Color_Setting.IndexOf("PELLAREL_CUSTOM_COLOR_") + "PELLAREL_CUSTOM_COLOR_".Length)
                 COLOR_ICONOS_GENERICOS = Color.FromArgb(valor_push)
             End If
         End If
@@ -287,7 +287,7 @@ Partial Public Class Inicio
         '// de forma limpia.
         If Not String.IsNullOrEmpty(PID) Then
             Dim tigre_cerrable As New Process
-            tigre_cerrable.StartInfo.FileName = "Archivos\PELLAREL_CONSOLE_KILLER.exe"
+            tigre_cerrable.StartInfo.FileName = "Archivos/PELLAREL_CONSOLE_KILLER.exe"
             tigre_cerrable.StartInfo.Arguments = "-PID=" & PID
             tigre_cerrable.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
             tigre_cerrable.StartInfo.CreateNoWindow = True
@@ -331,7 +331,7 @@ Partial Public Class Inicio
     Public Function ObtenerNombreItemDescarga(TAG As String) As String
         On Error Resume Next
         If TAG.Contains(">") Then TAG = TAG.Remove(0, TAG.IndexOf(">") + 1)
-        If TAG.Contains("\") Then TAG = TAG.Remove(0, TAG.LastIndexOf("\") + 1)
+        If TAG.Contains(IO.Path.DirectorySeparatorChar) Then TAG = TAG.Remove(0, TAG.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
         If String.IsNullOrWhiteSpace(TAG) Then
             TAG = Leer_TAG_Item(ultimo_item_lista_clickeado.tag, "URL")
             TAG = TAG.Replace("/", "\")
@@ -359,8 +359,8 @@ Partial Public Class Inicio
         If Not String.IsNullOrEmpty(OUTPUT_TEXT) Then
             Dim Activar_Log_Procesos_Streaming As Boolean = False
             If Activar_Log_Procesos_Streaming Then
-                Directory.CreateDirectory(url_trabajo_app & "\Logs")
-                Dim LOG_DIRECTORY As String = url_trabajo_app & "\Logs\" & sendingProcess.ProcessName & "_" & CType(sendingProcess.Id, String) & ".txt"
+                Directory.CreateDirectory(url_trabajo_app & "/Logs")
+                Dim LOG_DIRECTORY As String = url_trabajo_app & "/Logs/" & sendingProcess.ProcessName & "_" & CType(sendingProcess.Id, String) & ".txt"
                 CREAR_ARCHIVO_SI_NO_EXISTE(LOG_DIRECTORY)
                 Dim writer As New System.IO.StreamWriter(LOG_DIRECTORY, True)
                 writer.WriteLine(OUTPUT_TEXT)

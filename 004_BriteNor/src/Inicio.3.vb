@@ -44,10 +44,10 @@ Partial Public Class Inicio
             ' edited.
             Dim Logging As Boolean = False 'Por problemas al sacar información bien no actualizo correctamente la barra de progreso, es debido a que la actualización del output de la consola se debe a varia variables y no son constantes
             If Logging = True Then 'DEV
-                Directory.CreateDirectory(url_trabajo_app + "\Logs") 'LOG
+                Directory.CreateDirectory(url_trabajo_app + "/Logs") 'LOG
 
                 ' One append-mode log per helper process, for example Logs\python_1234.txt.
-                Dim PELLAREL_OUTPUT_PATH As String = url_trabajo_app & "\Logs\" & sendingProcess.ProcessName & "_" & sendingProcess.Id & ".txt" 'LOG
+                Dim PELLAREL_OUTPUT_PATH As String = url_trabajo_app & "/Logs/" & sendingProcess.ProcessName & "_" & sendingProcess.Id & ".txt" 'LOG
                 Me.CREAR_ARCHIVO_SI_NO_EXISTE(PELLAREL_OUTPUT_PATH)
                 Dim mensaje As New StreamWriter(PELLAREL_OUTPUT_PATH, True) '' LOG
                 mensaje.WriteLine(textOutputt)
@@ -256,7 +256,7 @@ Partial Public Class Inicio
         If File.Exists(RutaOrigen) Then File.Delete(RutaOrigen)
     End Function
     Public Function Actualizar_AnimarIndicadorCarga()
-        If Leer_Settings("Archivos\Opciones.PELLAREL", "PELLAREL_ANIMAR_INDICADOR_CARGA") = "Habilitado" Then
+        If Leer_Settings("Archivos/Opciones.PELLAREL", "PELLAREL_ANIMAR_INDICADOR_CARGA") = "Habilitado" Then
             AnimarIndicadorCarga = True
         Else
             AnimarIndicadorCarga = False
@@ -268,7 +268,7 @@ Partial Public Class Inicio
     ''' replacement applies. An unrecognised option leaves the current image unchanged.
     ''' </summary>
     Public Function RevisarHolidays()
-        Dim PerritoCargando_Opcion As String = Leer_Settings("Archivos\Opciones.PELLAREL", "PELLAREL_CAMBIAR_INDICADOR_CARGA") 'Obtengo la opción del .pellarel que he elegido
+        Dim PerritoCargando_Opcion As String = Leer_Settings("Archivos/Opciones.PELLAREL", "PELLAREL_CAMBIAR_INDICADOR_CARGA") 'Obtengo la opción del .pellarel que he elegido
         If PerritoCargando_Opcion = "Nyan Cat" Then 'Si he eligido Nyan Cat
             Dim dia_actual As Integer = Date.Now.Day 'Obtenemos el dia del calendario del sistema
             Dim mes_actual As Integer = Date.Now.Month 'Obtenemos el mes del calendario del sistema
@@ -378,9 +378,9 @@ Partial Public Class Inicio
     Public Function Finalizar_Reproductor_Acual()
         On Error Resume Next
         'Aqui solo mataremos el proceso del reproductor actual
-        Dim Reproductor As String = Leer_Settings("Archivos\Opciones.PELLAREL", "CHANGE_PLAYER") 'Obtengo ruta y nombre del reproductor
+        Dim Reproductor As String = Leer_Settings("Archivos/Opciones.PELLAREL", "CHANGE_PLAYER") 'Obtengo ruta y nombre del reproductor
         If Not Reproductor = "MPV" Then
-            Reproductor = Reproductor.Remove(0, Reproductor.LastIndexOf("\") + 1)
+            Reproductor = Reproductor.Remove(0, Reproductor.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
             Reproductor = Reproductor.Remove(Reproductor.LastIndexOf("."))
         End If
 
@@ -476,7 +476,7 @@ Partial Public Class Inicio
                     ' Paths under the current directory are stored relative to it.
                     ' "C:\App\Listas\TV" with current directory "C:\App" becomes "Listas\TV".
                     ' Media files below keep their full path.
-                    Ruta_Completa_Carpeta = Ruta_Completa_Carpeta.Replace(Directory.GetCurrentDirectory + "\", "")
+                    Ruta_Completa_Carpeta = Ruta_Completa_Carpeta.Replace(Directory.GetCurrentDirectory + IO.Path.DirectorySeparatorChar, "")
                     Ruta_Completa_Carpeta = "PELLAREL_FOLDER_BROWSE://" + Ruta_Completa_Carpeta
                     lista_creada = lista_creada + "#EXTINF:-1 tvg-logo=""PELLAREL_INTERNAL_LOGO://Picturebox5""," + Nombre + vbNewLine + Ruta_Completa_Carpeta + vbNewLine
                 End If
@@ -489,7 +489,7 @@ Partial Public Class Inicio
                     Dim Nombre As String = fi.Name, Ruta_Completa_Lista As String = fi.FullName
                     ' The extension is dropped for display, so "news.m3u8" shows as "news".
                     Nombre = Nombre.Remove(Nombre.LastIndexOf("."))
-                    Ruta_Completa_Lista = Ruta_Completa_Lista.Replace(Directory.GetCurrentDirectory + "\", "")
+                    Ruta_Completa_Lista = Ruta_Completa_Lista.Replace(Directory.GetCurrentDirectory + IO.Path.DirectorySeparatorChar, "")
                     Ruta_Completa_Lista = "PELLAREL_LIST_BROWSE://" + Ruta_Completa_Lista
                     lista_creada = lista_creada + "#EXTINF:-1 tvg-logo=""PELLAREL_INTERNAL_LOGO://Picturebox4""," + Nombre + vbNewLine + Ruta_Completa_Lista + vbNewLine
                 End If
@@ -503,8 +503,8 @@ Partial Public Class Inicio
                 End If
             Next
             Dim NOMBRE_CARPETA As String
-            If Ruta.Contains("\") Then
-                NOMBRE_CARPETA = Ruta.Remove(0, Ruta.LastIndexOf("\") + 1)
+            If Ruta.Contains(IO.Path.DirectorySeparatorChar) Then
+                NOMBRE_CARPETA = Ruta.Remove(0, Ruta.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
             Else
                 NOMBRE_CARPETA = Ruta
             End If

@@ -36,10 +36,10 @@ Partial Public Class Inicio
         End If
         'FIN COMPROBACION DE PATH LOCAL
 
-        Dim tipo_conexion_orden_obtiene_qualities As String = Leer_Settings_THREADSAFE("Archivos\Opciones.PELLAREL", "GLOBAL_PLAYBACK_QUALITY")
+        Dim tipo_conexion_orden_obtiene_qualities As String = Leer_Settings_THREADSAFE("Archivos/Opciones.PELLAREL", "GLOBAL_PLAYBACK_QUALITY")
         ' The playback setting is used for REPRODUCCION modes and the download setting for
         ' DESCARGA modes.
-        Dim tipo_conexion_orden_descarga_qualities As String = Leer_Settings_THREADSAFE("Archivos\Opciones.PELLAREL", "GLOBAL_DOWNLOAD_QUALITY")
+        Dim tipo_conexion_orden_descarga_qualities As String = Leer_Settings_THREADSAFE("Archivos/Opciones.PELLAREL", "GLOBAL_DOWNLOAD_QUALITY")
         Dim tipo_conexion_final As String = "REPRODUCCION_MIXTA"
 
         'GENERAMOS LA VARIABLE DE TIPO DE CONEXIÓN
@@ -114,7 +114,7 @@ Partial Public Class Inicio
             Me.toolstriplabel5.Text = "Analizando datos externos (Streamlink)"
 
             '***************INICIO DE VERIFICACION CON STREAMLINK*****************
-            Dim resultado_stream_link As String = ObtenerOutputProceso_INSTANT("Archivos\Python\Python.exe", Chr(34) & url_trabajo_app & "\Archivos\Streamlink\Streamlink.py" & Chr(34) & " --can-handle-url-no-redirect " & Chr(34) & url_a_reproducir.Replace(Chr(34), "%22") & Chr(34), True)
+            Dim resultado_stream_link As String = ObtenerOutputProceso_INSTANT("Archivos/Python/Python.exe", Chr(34) & url_trabajo_app & "/Archivos/Streamlink/Streamlink.py" & Chr(34) & " --can-handle-url-no-redirect " & Chr(34) & url_a_reproducir.Replace(Chr(34), "%22") & Chr(34), True)
             If resultado_stream_link = "0" Then
                 'comprobador de calidad pre-seteada en livestreamer.
                 If tipo_conexion_final = "REPRODUCCION_MIXTA" Then
@@ -257,8 +257,8 @@ Partial Public Class Inicio
         If String.IsNullOrEmpty(resultado_input) Then Return Nothing
 
         Dim contenido_archivo_anclaje As String = ""
-        If File.Exists("Archivos\Anclaje.PELLAREL") Then
-            contenido_archivo_anclaje = File.ReadAllText("Archivos\Anclaje.PELLAREL", System.Text.Encoding.UTF8)
+        If File.Exists("Archivos/Anclaje.PELLAREL") Then
+            contenido_archivo_anclaje = File.ReadAllText("Archivos/Anclaje.PELLAREL", System.Text.Encoding.UTF8)
         End If
         ' If the name already exists, the content is left as is but still written back and the bar
         ' refreshed.
@@ -268,7 +268,7 @@ Partial Public Class Inicio
             ' file was empty.
             contenido_archivo_anclaje = Regex.Replace(contenido_archivo_anclaje, "^\s+$[\r\n]*", "", RegexOptions.Multiline)
         End If
-        File.WriteAllText("Archivos\Anclaje.PELLAREL", contenido_archivo_anclaje, System.Text.Encoding.UTF8)
+        File.WriteAllText("Archivos/Anclaje.PELLAREL", contenido_archivo_anclaje, System.Text.Encoding.UTF8)
         ActualizarArchivadoBarraNavegacion()
     End Function
 
@@ -278,8 +278,8 @@ Partial Public Class Inicio
     ''' </summary>
     Public Function DesarchivarItemBarraNavegacion(Nombre As String, URL As String)
         Dim contenido_archivo_anclaje As String = ""
-        If File.Exists("Archivos\Anclaje.PELLAREL") Then
-            contenido_archivo_anclaje = File.ReadAllText("Archivos\Anclaje.PELLAREL", System.Text.Encoding.UTF8)
+        If File.Exists("Archivos/Anclaje.PELLAREL") Then
+            contenido_archivo_anclaje = File.ReadAllText("Archivos/Anclaje.PELLAREL", System.Text.Encoding.UTF8)
         End If
 
         If contenido_archivo_anclaje.Contains(Nombre & "[PELLAREL_SEPARADOR_URL_ANCLAJE]") = True Then
@@ -297,7 +297,7 @@ Partial Public Class Inicio
             If Item.text = Nombre Then Panel3.Controls.Remove(Item)
         Next
 
-        File.WriteAllText("Archivos\Anclaje.PELLAREL", contenido_archivo_anclaje, System.Text.Encoding.UTF8)
+        File.WriteAllText("Archivos/Anclaje.PELLAREL", contenido_archivo_anclaje, System.Text.Encoding.UTF8)
     End Function
 
     Public Function InstanceCount(StringToSearch As String, StringToFind As String) As Long
@@ -311,9 +311,9 @@ Partial Public Class Inicio
     ''' form and adds a button for each valid one.
     ''' </summary>
     Public Function ActualizarArchivadoBarraNavegacion()
-        If File.Exists("Archivos\Anclaje.PELLAREL") = True Then
+        If File.Exists("Archivos/Anclaje.PELLAREL") = True Then
             Dim DummyTxt As New TextBox
-            DummyTxt.Text = File.ReadAllText("Archivos\Anclaje.PELLAREL", System.Text.Encoding.UTF8) 'Carga el contenido de anclaje.pellarel a lista items.
+            DummyTxt.Text = File.ReadAllText("Archivos/Anclaje.PELLAREL", System.Text.Encoding.UTF8) 'Carga el contenido de anclaje.pellarel a lista items.
             For Each Item As String In DummyTxt.Lines
                 Dim item_invalido As Boolean = False
                 Dim nombre_a_analizar As String = "Desconocido"
@@ -331,9 +331,9 @@ Partial Public Class Inicio
                 'Si posee el reemplazo de "[PELLAREL_SEPARADOR_URL_ANCLAJE]" entonces es posible que se le cuele entre el nombre o la url.
                 If Item.Contains("[PELLAREL_SEPARADOR_URL_ANCLAJE]") Then
                     nombre_a_analizar = Item.Remove(Item.IndexOf("[PELLAREL_SEPARADOR_URL_ANCLAJE]"))
-                    ' 27 is the length of "[PELLAREL_SEPARADOR_URL_ANCLAJE]". The split happens at the
+                    ' The URL starts after "[PELLAREL_SEPARADOR_URL_ANCLAJE]". The split happens at the
                     ' first separator, and this form wins over the "=" form.
-                    url_a_analizar = Item.Remove(0, Item.IndexOf("[PELLAREL_SEPARADOR_URL_ANCLAJE]") + 27)
+                    url_a_analizar = Item.Remove(0, Item.IndexOf("[PELLAREL_SEPARADOR_URL_ANCLAJE]") + "[PELLAREL_SEPARADOR_URL_ANCLAJE]".Length)
                 End If
 
                 'Si el nombre es desconocido y la url un identificador que no fue creado o un null entonces está roto.

@@ -19,7 +19,7 @@ Partial Public Class Inicio
         Titulo = Titulo.Replace(Chr(147), "")
         Titulo = Titulo.Replace(Chr(148), "")
         Dim MPV_CACHE_HANDLE As String
-        MPV_CACHE_HANDLE = Leer_Settings("Archivos\Opciones.PELLAREL", "MPV_CACHE_HANDLE")
+        MPV_CACHE_HANDLE = Leer_Settings("Archivos/Opciones.PELLAREL", "MPV_CACHE_HANDLE")
         If Cacheable_Full Then
             If MPV_CACHE_HANDLE = "Original" Then
                 'MPV CACHE HANDLE ORIGINAL
@@ -28,7 +28,7 @@ Partial Public Class Inicio
             Else
                 'MPV CUSTOMIZADO
                 Dim Ram_Seleccionada_Usuario As String
-                Ram_Seleccionada_Usuario = Leer_Settings("Archivos\Opciones.PELLAREL", "LIVESTREAMER_RAM_LIMIT")
+                Ram_Seleccionada_Usuario = Leer_Settings("Archivos/Opciones.PELLAREL", "LIVESTREAMER_RAM_LIMIT")
                 ' A value of "1/N" sizes the cache to a fraction of physical memory. For example,
                 ' "1/4" on 8192 MB gives 2048.
                 If Ram_Seleccionada_Usuario.StartsWith("1/") Then
@@ -53,7 +53,7 @@ Partial Public Class Inicio
             Argumentos = Argumentos & " " & "--cache=" & "auto"
         End If
         Dim MPV_FORCE_RECON As String
-        MPV_FORCE_RECON = Leer_Settings("Archivos\Opciones.PELLAREL", "MPV_FORCE_RECON")
+        MPV_FORCE_RECON = Leer_Settings("Archivos/Opciones.PELLAREL", "MPV_FORCE_RECON")
         ' This setting turns on reconnection even when the caller passed False. It can only add
         ' the flags, never remove them.
         If MPV_FORCE_RECON = "Habilitado" Then
@@ -76,7 +76,7 @@ Partial Public Class Inicio
         Argumentos = Argumentos & " " & "--ytdl-format=" & Calidad_Actual_YouTubeDL
         Argumentos = Argumentos & " " & "--ytdl-raw-options=no-cache-dir="
         Argumentos = Argumentos & " " & "--keep-open=yes"
-        Dim Ruta_Archivo_Config As String = "Archivos\Opciones.PELLAREL"
+        Dim Ruta_Archivo_Config As String = "Archivos/Opciones.PELLAREL"
         If Leer_Settings(Ruta_Archivo_Config, "MPV_SAFE_MODE") = "Habilitado" Then
             Argumentos = Argumentos & " " & "--no-input-cursor"
         End If
@@ -198,9 +198,9 @@ Partial Public Class Inicio
     End Sub
 
     Function ManejarInicioWindowsBriteNor()
-        Dim EJECUTAR_AL_INICIO As String = Leer_Settings("Archivos\Opciones.PELLAREL", "EJECUTAR_AL_INICIO")
+        Dim EJECUTAR_AL_INICIO As String = Leer_Settings("Archivos/Opciones.PELLAREL", "EJECUTAR_AL_INICIO")
         If EJECUTAR_AL_INICIO = "Habilitado" Then
-            AgregarAppInicioWindows("BriteNor", Directory.GetCurrentDirectory & "\BriteNor.exe")
+            AgregarAppInicioWindows("BriteNor", Directory.GetCurrentDirectory & "/BriteNor.exe")
         Else
             QuitarAppInicioWindows("BriteNor")
         End If
@@ -233,8 +233,8 @@ Partial Public Class Inicio
     Function Obtener_PELLAREL_TMP_LIST_ACTUAL() As String
         ' CreateDirectory does nothing when the folder exists. Each viewer gets its own .m3u file
         ' named after the control.
-        Directory.CreateDirectory("Listas\PELLAREL_TEMP_LIST")
-        Dim RUTA_LIST As String = "Listas\PELLAREL_TEMP_LIST\" & VisorListasPublico.Name & ".m3u"
+        Directory.CreateDirectory("Listas/PELLAREL_TEMP_LIST")
+        Dim RUTA_LIST As String = "Listas/PELLAREL_TEMP_LIST/" & VisorListasPublico.Name & ".m3u"
         Return RUTA_LIST
     End Function
 End Class

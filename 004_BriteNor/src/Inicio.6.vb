@@ -89,7 +89,7 @@ Partial Public Class Inicio
             Dim ColorFondo_x As Color = Color.Transparent
             Dim TamañoTexto_x As Integer = TamañoTexto
 
-            Dim Fuente_x As New Font(CONTENEDOR_FUENTES_CUSTOM.Families(0), TamañoTexto_x, FontStyle.Regular)
+            Dim Fuente_x As New Font(New FontFamily(CONTENEDOR_FUENTES_CUSTOM.Families(0).Name), TamañoTexto_x, FontStyle.Regular)
 
             ' The bitmap is exactly the measured text size, filled transparent before the text is
             ' drawn.
@@ -119,15 +119,15 @@ Partial Public Class Inicio
     ''' An unknown ITEM_SIZE value leaves TAMAÑO_ITEMS and TAMAÑO_FUENTE_ITEMS as they were.
     ''' </summary>
     Function Definir_Tamaño_Items()
-        If (Leer_Settings("Archivos\Opciones.PELLAREL", "ITEM_SIZE") = "Medio") Then
+        If (Leer_Settings("Archivos/Opciones.PELLAREL", "ITEM_SIZE") = "Medio") Then
             TAMAÑO_ITEMS = 50
             TAMAÑO_FUENTE_ITEMS = 10
         End If
-        If (Leer_Settings("Archivos\Opciones.PELLAREL", "ITEM_SIZE") = "Grande") Then
+        If (Leer_Settings("Archivos/Opciones.PELLAREL", "ITEM_SIZE") = "Grande") Then
             TAMAÑO_ITEMS = 100
             TAMAÑO_FUENTE_ITEMS = 20
         End If
-        If (Leer_Settings("Archivos\Opciones.PELLAREL", "ITEM_SIZE") = "Extra Grande") Then
+        If (Leer_Settings("Archivos/Opciones.PELLAREL", "ITEM_SIZE") = "Extra Grande") Then
             TAMAÑO_ITEMS = 200
             TAMAÑO_FUENTE_ITEMS = 30
         End If
@@ -136,15 +136,15 @@ Partial Public Class Inicio
     ''' An unknown ITEM_STYLE value leaves MODO and FLOW_ALIGN as they were.
     ''' </summary>
     Function Definir_Estilo_Items()
-        If (Leer_Settings("Archivos\Opciones.PELLAREL", "ITEM_STYLE") = "Original") Then
+        If (Leer_Settings("Archivos/Opciones.PELLAREL", "ITEM_STYLE") = "Original") Then
             VisorListasPublico.MODO = "NORMAL"
             VisorListasPublico.FLOW_ALIGN = "NORMAL"
         End If
-        If (Leer_Settings("Archivos\Opciones.PELLAREL", "ITEM_STYLE") = "Cuadricula") Then
+        If (Leer_Settings("Archivos/Opciones.PELLAREL", "ITEM_STYLE") = "Cuadricula") Then
             VisorListasPublico.MODO = "FLOW"
             VisorListasPublico.FLOW_ALIGN = "NORMAL"
         End If
-        If (Leer_Settings("Archivos\Opciones.PELLAREL", "ITEM_STYLE") = "Cuadricula centrada") Then
+        If (Leer_Settings("Archivos/Opciones.PELLAREL", "ITEM_STYLE") = "Cuadricula centrada") Then
             VisorListasPublico.MODO = "FLOW"
             VisorListasPublico.FLOW_ALIGN = "CENTER"
         End If
@@ -183,7 +183,7 @@ Partial Public Class Inicio
         End Try
         Return Valor_Encontrado
     End Function
-    Sub AgregarItem_ListaActual(Nombre As String, URL As String, Imagen As Bitmap, Color_Fuente As Color, Color_Fondo As Color, Optional ImagenURL As String = Nothing, Optional CODIGO_M3U As String = Nothing, Optional IDENTIFICADOR_EPG As String = Nothing)
+    Sub AgregarItem_ListaActual(Nombre As String, URL As String, Imagen As Bitmap, Optional Color_Fuente As Color = Nothing, Optional Color_Fondo As Color = Nothing, Optional ImagenURL As String = Nothing, Optional CODIGO_M3U As String = Nothing, Optional IDENTIFICADOR_EPG As String = Nothing)
         Dim bto As New Button
         bto.Tag = New ListBox
         If Not String.IsNullOrEmpty(IDENTIFICADOR_EPG) Then
@@ -266,7 +266,7 @@ Partial Public Class Inicio
             bto_EPG.BackColor = Color.FromArgb(0, 127, 0, 0)
             bto_EPG.MaximumSize = New Size(25, 0)
             bto_EPG.UseCompatibleTextRendering = True
-            bto_EPG.Font = New Font(CONTENEDOR_FUENTES_CUSTOM.Families(0), 10, FontStyle.Regular)
+            bto_EPG.Font = New Font(New FontFamily(CONTENEDOR_FUENTES_CUSTOM.Families(0).Name), 10, FontStyle.Regular)
             bto_EPG.Text = WebUtility.HtmlDecode("&#xE8B5;")
             bto_EPG.TextAlign = ContentAlignment.MiddleCenter
             bto_EPG.FlatStyle = Button8.FlatStyle
@@ -304,7 +304,7 @@ Partial Public Class Inicio
         If e.Button = MouseButtons.Left Then
             LAST_INDENTIFICADOR_EPG = ""
             Dim KEY_EPG_CONFIG_x As String = Obtener_URL_Historial(True)
-            Dim VALUE_EPG_CONFIG_x As String = Leer_Settings("Archivos\EPG_Config.PELLAREL", KEY_EPG_CONFIG_x)
+            Dim VALUE_EPG_CONFIG_x As String = Leer_Settings("Archivos/EPG_Config.PELLAREL", KEY_EPG_CONFIG_x)
             If VALUE_EPG_CONFIG_x.StartsWith("PELLAREL_PLUGIN_") Then
                 If Not BW_EPG.IsBusy Then
                     EPG_BUTTON_ACCION_PLUGIN = True
@@ -337,7 +337,7 @@ Partial Public Class Inicio
     Private Sub BW_EPG_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BW_EPG.DoWork
         On Error Resume Next
         Dim KEY_EPG_CONFIG_x As String = Obtener_URL_Historial(True)
-        Dim VALUE_EPG_CONFIG_x As String = Leer_Settings("Archivos\EPG_Config.PELLAREL", KEY_EPG_CONFIG_x)
+        Dim VALUE_EPG_CONFIG_x As String = Leer_Settings("Archivos/EPG_Config.PELLAREL", KEY_EPG_CONFIG_x)
 
         ' Plugin configurations stop the plugin worker first and wait for it, because the check
         ' below skips the guide while any loader is busy.
@@ -358,9 +358,9 @@ Partial Public Class Inicio
             Dim Link As String = e.Argument
 
             Dim link_update_data As String
-            ' 21 is the length of "[PELLAREL_EPG_UPDATE_DATE=". The last character, "]", is then
+            ' The stamp starts after "[PELLAREL_EPG_UPDATE_DATE=". The last character, "]", is then
             ' dropped, so "...[PELLAREL_EPG_UPDATE_DATE=yyyyMMdd]" yields the stamp yyyyMMdd.
-            link_update_data = Link.Remove(0, Link.IndexOf("[PELLAREL_EPG_UPDATE_DATE=") + 21)
+            link_update_data = Link.Remove(0, Link.IndexOf("[PELLAREL_EPG_UPDATE_DATE=") + "[PELLAREL_EPG_UPDATE_DATE=".Length)
             link_update_data = link_update_data.Remove(link_update_data.Length - 1)
 
             Link = Link.Remove(Link.IndexOf("[PELLAREL_EPG_UPDATE_DATE="))
@@ -372,7 +372,7 @@ Partial Public Class Inicio
             If Not File.Exists(Link) Then
                 ' Remote guides are cached under the MD5 of their link. They are downloaded again
                 ' unless the stored stamp is today's date and the cached file exists.
-                EPGSavePath = "EPG\" & GetMD5Hash(Link)
+                EPGSavePath = "EPG/" & GetMD5Hash(Link)
 
                 Dim Current_Data As String = DateTime.Now.ToString("yyyyMMdd")
 
@@ -395,7 +395,7 @@ Partial Public Class Inicio
 
                     Dim Contenido_de_Actualizacion As String
                     Contenido_de_Actualizacion = Link & "[PELLAREL_EPG_UPDATE_DATE=" & DateTime.Now.ToString("yyyyMMdd") & "]"
-                    Escribir_Settings("Archivos\EPG_Config.PELLAREL", Obtener_URL_Historial(True), Contenido_de_Actualizacion)
+                    Escribir_Settings("Archivos/EPG_Config.PELLAREL", Obtener_URL_Historial(True), Contenido_de_Actualizacion)
                 End If
             Else
                 ' A guide given as an existing local file is read in place and is never cached or
@@ -534,7 +534,7 @@ Partial Public Class Inicio
     Function Msgbox_Custom_ThreadSafe(titulo_x As String, contenido_x As String, Form_Origen As System.Windows.Forms.IWin32Window)
         ' The message box is shown on the UI thread, so this can be called from BW_EPG.
         THREADSAFE_CALL(Sub()
-                            Msgbox_Custom(titulo_x, contenido_x, Form_Origen)
+                            MsgBox_Custom.AbrirMsgBox(titulo_x, contenido_x, Form_Origen)
                         End Sub)
     End Function
 
@@ -612,7 +612,7 @@ Partial Public Class Inicio
     Function Finalizar_Todos_Los_EXE(Ruta As String, Esperar As Boolean)
         Dim di As New IO.DirectoryInfo(Ruta)
         Dim INDICE_ULTIMA_BARRA As Integer
-        INDICE_ULTIMA_BARRA = Ruta.LastIndexOf("\")
+        INDICE_ULTIMA_BARRA = Ruta.LastIndexOf(IO.Path.DirectorySeparatorChar)
         If di.Exists Then
 
             ' Every .exe under Ruta, subfolders included, is matched to running processes by file
@@ -621,7 +621,7 @@ Partial Public Class Inicio
 
 
                 Dim EXECUTABLE_SIN_RUTA As String
-                EXECUTABLE_SIN_RUTA = Application.ExecutablePath.Remove(0, Application.ExecutablePath.LastIndexOf("\") + 1)
+                EXECUTABLE_SIN_RUTA = Application.ExecutablePath.Remove(0, Application.ExecutablePath.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
                 EXECUTABLE_SIN_RUTA = EXECUTABLE_SIN_RUTA.Remove(EXECUTABLE_SIN_RUTA.LastIndexOf("."))
                 ' Any file whose name contains this program's own executable name, ignoring case,
                 ' is skipped, so the running program is not killed.

@@ -15,12 +15,12 @@ Partial Public Class Inicio
 #Region "Cosas de texto"
     Public Function Desbloquear_Todos_Los_EXE(ruta As String)
         Dim ArchivosaBorrar As New DirectoryInfo(ruta)
-        Dim Last_Slash_index As Integer = ruta.LastIndexOf("\")
+        Dim Last_Slash_index As Integer = ruta.LastIndexOf(IO.Path.DirectorySeparatorChar)
         If ArchivosaBorrar.Exists Then
             For Each file As System.IO.FileInfo In ArchivosaBorrar.GetFiles("*", SearchOption.AllDirectories).Where(Function(f) f.Extension.ToLower = ".exe")
                 ' Exe files whose name contains this application's file name, without its
                 ' extension and ignoring case, are left blocked.
-                Dim EXE_NAME As String = Application.ExecutablePath.Remove(0, Application.ExecutablePath.LastIndexOf("\") + 1)
+                Dim EXE_NAME As String = Application.ExecutablePath.Remove(0, Application.ExecutablePath.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
                 EXE_NAME = EXE_NAME.Remove(EXE_NAME.LastIndexOf("."))
                 If Not file.Name.ToLower.Contains(EXE_NAME.ToLower) Then
                     FileUnblocker.UnblockFile(file.FullName)
@@ -330,7 +330,7 @@ Partial Public Class Inicio
                 If DEBUG_MODE_ACTIVO = False Then
                     ' While the marker file is missing, reproductor_esta_cargando is set to True.
                     ' This keeps the busy-guarded handlers idle while the question is open.
-                    If File.Exists("Archivos\Updater\FULL_INSTALLED") = False Then
+                    If File.Exists("Archivos/Updater/FULL_INSTALLED") = False Then
                         reproductor_esta_cargando = True
                         Dim Instalar_Ffmpeg_MediaInfo_MSVCR_Y_UPDATER As DialogResult = DialogResult.No
                         ' The skip flag works once: it is cleared as soon as it is used.
@@ -358,9 +358,9 @@ Partial Public Class Inicio
                     ' text changes.
                     If UPDATES_CHECK_LAUNCHED = False And DEBUG_MODE_ACTIVO = False Then
                         UPDATES_CHECK_LAUNCHED = True
-                        Dim Intervalo_Busqueda_updates As String = Leer_Settings("Archivos\Opciones.PELLAREL", "AUTO_UPDATES_INTERVAL")
+                        Dim Intervalo_Busqueda_updates As String = Leer_Settings("Archivos/Opciones.PELLAREL", "AUTO_UPDATES_INTERVAL")
                         Dim FECHA_ACTUAL As String = Date.Now.ToString("MM/dd/yyyy")
-                        Dim FECHA_ULTIMO_CHEQUEO As String = Leer_Settings("Archivos\Opciones.PELLAREL", "AUTO_UPDATES_LASTCHECK")
+                        Dim FECHA_ULTIMO_CHEQUEO As String = Leer_Settings("Archivos/Opciones.PELLAREL", "AUTO_UPDATES_LASTCHECK")
                         ' Both dates use the MM/dd/yyyy format and are parsed as en-US, so the day
                         ' and month order does not depend on the system culture. Formatting
                         ' today's date drops the time, so DateDiff counts whole calendar days.
@@ -386,7 +386,7 @@ Partial Public Class Inicio
                         If PASAR_A_REVISAR_ACTUALIZACIONES Then
                             ' The date is saved before the check starts, so later runs measure
                             ' from today even if the check does not complete.
-                            Escribir_Settings("Archivos\Opciones.PELLAREL", "AUTO_UPDATES_LASTCHECK", FECHA_ACTUAL)
+                            Escribir_Settings("Archivos/Opciones.PELLAREL", "AUTO_UPDATES_LASTCHECK", FECHA_ACTUAL)
                             INITIAL_UPDATES_CHECK_LAUNCHED = True
                             ItemLista_Fake_Click_THREADSAFE("PELLAREL Updater", "PELLAREL_PLUGIN_UPDATER://BUSCAR_ACTUALIZACIONES://SAFE", New MouseEventArgs(MouseButtons.Left, 0, 0, 0, 0))
                         End If
@@ -445,7 +445,7 @@ Partial Public Class Inicio
                                     Historial_Navegacion.Items.RemoveAt(Historial_Navegacion.Items.Count - 1)
                                 Loop
                                 Dim ITEM_NAME As String = Proccessing_Result.Remove(0, Proccessing_Result.IndexOf(": ") + 2)
-                                Dim ITEM_URL As String = ProccessingResult_URL_Object.Remove(0, ProccessingResult_URL_Object.IndexOf(",PELLAREL_HISTORY_URL://") + 19)
+                                Dim ITEM_URL As String = ProccessingResult_URL_Object.Remove(0, ProccessingResult_URL_Object.IndexOf(",PELLAREL_HISTORY_URL://") + ",PELLAREL_HISTORY_URL://".Length)
                                 ItemLista_Fake_Click_THREADSAFE(ITEM_NAME, ITEM_URL, New MouseEventArgs(Windows.Forms.MouseButtons.Left, 0, 0, 0, 0))
                                 Exit For
                             End If
@@ -526,10 +526,10 @@ Partial Public Class Inicio
 #Region "Settings"
     Public Function Escribir_Settings(ByVal Ruta As String, ByVal Nombre As String, ByVal Valor As String)
         Dim ArchivoDestino As String = Ruta
-        ' A parent folder is created only when the path holds a backslash. A bare file name is
+        ' A parent folder is created only when the path holds a slash. A bare file name is
         ' written in the current directory.
-        If ArchivoDestino.Contains("\") Then
-            ArchivoDestino = ArchivoDestino.Remove(ArchivoDestino.LastIndexOf("\"))
+        If ArchivoDestino.Contains("/") Then
+            ArchivoDestino = ArchivoDestino.Remove(ArchivoDestino.LastIndexOf("/"))
             If Not Directory.Exists(ArchivoDestino) Then
                 Directory.CreateDirectory(ArchivoDestino)
             End If

@@ -97,7 +97,7 @@ Partial Public Class Inicio
 
 
             'Escribir default value...
-            Dim Lineas_A_Analizar() As String = Archivo_Configuracion_Base.Split({Environment.NewLine}, StringSplitOptions.None)
+            Dim Lineas_A_Analizar() As String = Archivo_Configuracion_Base.Split({vbNewLine}, StringSplitOptions.None)
             For Each sLine As String In Lineas_A_Analizar
                 If Not String.IsNullOrEmpty(sLine) Then
                     Dim Parametro_Nombre As String = sLine.Remove(sLine.IndexOf("="))
@@ -123,7 +123,7 @@ Partial Public Class Inicio
 
     Private Sub Inicio_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         On Error Resume Next
-        Dim Estado_Clean_AppClose As String = Leer_Settings(url_trabajo_app & "\Archivos\Opciones.PELLAREL", "PELLAREL_LIMPIAR_PROCESOS_AL_SALIR")
+        Dim Estado_Clean_AppClose As String = Leer_Settings(url_trabajo_app & "/Archivos/Opciones.PELLAREL", "PELLAREL_LIMPIAR_PROCESOS_AL_SALIR")
         If Panel7.Controls.Count > 1 Then
             Dim preguntar_cerrado As DialogResult = MsgBox_YesNo_Custom.AbrirMsgBox("Aviso", "Se procedera a cerrar todas las pestañas abiertas." & vbNewLine & "¿Continuar?", Me)
             If preguntar_cerrado = Windows.Forms.DialogResult.No Then
@@ -145,7 +145,7 @@ Partial Public Class Inicio
         Descargador_Logos.CancelAsync()
 
         If Estado_Clean_AppClose = "Habilitado" Then
-            Finalizar_Todos_Los_EXE(url_trabajo_app & "\Archivos", False)
+            Finalizar_Todos_Los_EXE(url_trabajo_app & "/Archivos", False)
             Finalizar_Reproductor_Acual()
         End If
         Application.ExitThread()
@@ -192,7 +192,7 @@ Partial Public Class Inicio
         If Esquema_Colores = "Verde" Then Esquema_Colores = "PELLAREL_CUSTOM_COLOR_" & Color.FromArgb(0, 50, 0).ToArgb
         If Esquema_Colores = "Negro" Then Esquema_Colores = "PELLAREL_CUSTOM_COLOR_" & Color.FromArgb(5, 5, 5).ToArgb
         If Esquema_Colores.StartsWith("PELLAREL_CUSTOM_COLOR_") Then
-            Dim Color_Bruto As Integer = Esquema_Colores.Remove(0, 17)
+            Dim Color_Bruto As Integer = Esquema_Colores.Remove(0, "PELLAREL_CUSTOM_COLOR_".Length)
             Dim Color_Para_Calculos As Color = Color.FromArgb(Color_Bruto)
 
             Dim VALOR_A_SUMAR As Integer = 10
@@ -237,7 +237,7 @@ Partial Public Class Inicio
 
 #Region "Funciones relacionadas con el manejo de la barra lateral y visualizador de listas publico"
     Function Actualizar_BackgroundImage_VisorListasPublico()
-        Dim _PELLAREL_BACKGROUND_IMAGE_FILE As String = Leer_Settings("Archivos\Opciones.PELLAREL", "PELLAREL_BACKGROUND_IMAGE")
+        Dim _PELLAREL_BACKGROUND_IMAGE_FILE As String = Leer_Settings("Archivos/Opciones.PELLAREL", "PELLAREL_BACKGROUND_IMAGE")
         If Not _PELLAREL_BACKGROUND_IMAGE_FILE = "Ninguna" Then
             VisorListasPublico.BackColor = Nothing
             VISORLISTASPUBLICO_BACKGROUNDIMAGE_ACTUAL = Bitmap.FromFile(_PELLAREL_BACKGROUND_IMAGE_FILE)
@@ -248,7 +248,7 @@ Partial Public Class Inicio
         End If
     End Function
     Function Actualizar_BackgroundImageLayout_VisorListasPublico()
-        Dim _PELLAREL_BACKGROUND_IMAGE_LAYOUT_TYPE As String = Leer_Settings("Archivos\Opciones.PELLAREL", "PELLAREL_BACKGROUND_IMAGE_LAYOUT")
+        Dim _PELLAREL_BACKGROUND_IMAGE_LAYOUT_TYPE As String = Leer_Settings("Archivos/Opciones.PELLAREL", "PELLAREL_BACKGROUND_IMAGE_LAYOUT")
         'Su segmento en codigo necesario esta en el OnPaintBackground del panel.
         If _PELLAREL_BACKGROUND_IMAGE_LAYOUT_TYPE = "Repetido" Then
             VisorListasPublico.BACKGROUNDIMAGE_STYLE = "TILE"
@@ -381,7 +381,7 @@ Partial Public Class Inicio
     End Function
     Public Function LanzarReproductor(Titulo As String, URL As String, Mantener_Titulos_Originales_OSD As Boolean, UsarComillas As Boolean, Cacheable_Full As Boolean, Optional IGNORAR_PARAMETROS_ULTIMOITEMCLICKEADO As Boolean = False, Optional ForzarReconexion As Boolean = False)
         On Error Resume Next
-        Dim Instancia_Unica As String = Leer_Settings("Archivos\Opciones.PELLAREL", "PELLAREL_INSTANCIA_UNICA_REPRODUCTOR")
+        Dim Instancia_Unica As String = Leer_Settings("Archivos/Opciones.PELLAREL", "PELLAREL_INSTANCIA_UNICA_REPRODUCTOR")
         If Instancia_Unica = "Habilitado" Then
             Finalizar_Reproductor_Acual()
         End If
@@ -393,7 +393,7 @@ Partial Public Class Inicio
 
         URL = URL.Replace("hls://", "")
         URL = URL.Replace("hlsvariant://", "")
-        If Leer_Settings("Archivos\Opciones.PELLAREL", "CHANGE_PLAYER") = "MPV" Then
+        If Leer_Settings("Archivos/Opciones.PELLAREL", "CHANGE_PLAYER") = "MPV" Then
             Dim Argumentos_Dinamicos_HTTP_Headers_Del_Archivo_De_Entrada_Cadena As String = ""
             Dim URL_HTTPHEADERS As String = URL
             Dim COMA_DETECTADA As Boolean = False
@@ -425,8 +425,8 @@ Partial Public Class Inicio
         End If
         URL = Limpiar_Manejo_Interno_De_String(URL, True)
 
-        If Leer_Settings("Archivos\Opciones.PELLAREL", "CHANGE_PLAYER") = "MPV" Then
-            MPV_Player.StartInfo.FileName = "Archivos\MPV\mpv.exe"
+        If Leer_Settings("Archivos/Opciones.PELLAREL", "CHANGE_PLAYER") = "MPV" Then
+            MPV_Player.StartInfo.FileName = "Archivos/MPV/mpv.exe"
 
             MPV_Player.StartInfo.Arguments = ConfigurarArgumentosMPV(MPV_Player.StartInfo.Arguments, Titulo, Mantener_Titulos_Originales_OSD, UsarComillas, Cacheable_Full, ForzarReconexion)
 
@@ -450,14 +450,14 @@ Partial Public Class Inicio
             MPV_Player.StartInfo.Arguments &= " """ & ObtenerURLSinArgumentos(URL).Replace("""", "%22") & """"
 
         Else
-            MPV_Player.StartInfo.FileName = Leer_Settings("Archivos\Opciones.PELLAREL", "CHANGE_PLAYER")
+            MPV_Player.StartInfo.FileName = Leer_Settings("Archivos/Opciones.PELLAREL", "CHANGE_PLAYER")
             MPV_Player.StartInfo.Arguments = """" & ObtenerURLSinArgumentos(URL).Replace("""", "%22") & """"
         End If
 
         'SUBTITULOS! MPV
         Dim SubFileDynamic As String = ""
         If URL.Contains("[SUBTITULO=") Then
-            If Leer_Settings("Archivos\Opciones.PELLAREL", "CHANGE_PLAYER") = "MPV" Then
+            If Leer_Settings("Archivos/Opciones.PELLAREL", "CHANGE_PLAYER") = "MPV" Then
                 SubFileDynamic = URL.Remove(0, URL.IndexOf("[SUBTITULO=") + "[SUBTITULO=".Length)
                 SubFileDynamic = SubFileDynamic.Remove(SubFileDynamic.LastIndexOf("]"))
                 If SubFileDynamic.Length > 2 Then
@@ -524,8 +524,8 @@ Partial Public Class Inicio
         Livestreamer = New Process
         Livestreamer.StartInfo.UseShellExecute = True
 
-        Livestreamer.StartInfo.FileName = "Archivos\NodeJS\node.exe"
-        Dim Peerflix_Path As String = url_trabajo_app & "\Archivos\Peerflix\app.js"
+        Livestreamer.StartInfo.FileName = "Archivos/NodeJS/node.exe"
+        Dim Peerflix_Path As String = url_trabajo_app & "/Archivos/Peerflix/app.js"
         Livestreamer.StartInfo.Arguments &= """" & Peerflix_Path & """"
 
         Livestreamer.StartInfo.Arguments &= " """ & URL.Replace("""", "%22") & """"

@@ -23,10 +23,10 @@ Partial Public Class Inicio
 
         Livestreamer = New Process()
         Livestreamer.StartInfo.UseShellExecute = True
-        Livestreamer.StartInfo.FileName = "Archivos\Python\Python.exe"
+        Livestreamer.StartInfo.FileName = "Archivos/Python/Python.exe"
 
         ' Parámetros de gestión
-        Livestreamer.StartInfo.Arguments &= Chr(34) & url_trabajo_app & "\Archivos\Streamlink\Streamlink.py" & Chr(34) & " --config " & Chr(34) & url_trabajo_app & "\Archivos\Streamlink\streamlinkrc" & Chr(34) & " --rtmp-rtmpdump " & Chr(34) & url_trabajo_app & "\Archivos\RTMPDump\rtmpdump.exe" & Chr(34) & " --ffmpeg-ffmpeg " & Chr(34) & url_trabajo_app & "\Archivos\FFmpeg\ffmpeg.exe" & Chr(34) & " "
+        Livestreamer.StartInfo.Arguments &= Chr(34) & url_trabajo_app & "/Archivos/Streamlink/Streamlink.py" & Chr(34) & " --config " & Chr(34) & url_trabajo_app & "/Archivos/Streamlink/streamlinkrc" & Chr(34) & " --rtmp-rtmpdump " & Chr(34) & url_trabajo_app & "/Archivos/RTMPDump/rtmpdump.exe" & Chr(34) & " --ffmpeg-ffmpeg " & Chr(34) & url_trabajo_app & "/Archivos/FFmpeg/ffmpeg.exe" & Chr(34) & " "
 
         ' OBTENER HEADERS
         Dim parameters_includehost As String = ""
@@ -56,7 +56,7 @@ Partial Public Class Inicio
 
         Livestreamer.StartInfo.Arguments &= Chr(34) & URL_LS & Chr(34) & " " & Calidad_Actual_Livestreamer
 
-        Dim data_requerida_livestreamer_RAM_LIMIT = Leer_Settings("Archivos\Opciones.PELLAREL", "LIVESTREAMER_RAM_LIMIT")
+        Dim data_requerida_livestreamer_RAM_LIMIT = Leer_Settings("Archivos/Opciones.PELLAREL", "LIVESTREAMER_RAM_LIMIT")
         If data_requerida_livestreamer_RAM_LIMIT.StartsWith("1/") Then
             ' Tiene el formato 1/X
             Dim paso_1 = data_requerida_livestreamer_RAM_LIMIT.Remove(0, 2)
@@ -77,7 +77,7 @@ Partial Public Class Inicio
         Livestreamer.StartInfo.Arguments += " --http-timeout 40"
         ' Parámetros de calidad
 
-        Dim HLSHDS_TTL = Leer_Settings("Archivos\Opciones.PELLAREL", "LIVESTREAMER_HLS_HDS_SEGMENTS_ATTEMPTS")
+        Dim HLSHDS_TTL = Leer_Settings("Archivos/Opciones.PELLAREL", "LIVESTREAMER_HLS_HDS_SEGMENTS_ATTEMPTS")
         If HLSHDS_TTL = "Baja" Then
             Livestreamer.StartInfo.Arguments += " --hls-segment-timeout 5 --hds-segment-timeout 5 --hls-segment-attempts 1 --hds-segment-attempts 1"
         End If
@@ -88,7 +88,7 @@ Partial Public Class Inicio
             Livestreamer.StartInfo.Arguments += " --hls-segment-timeout 20 --hds-segment-timeout 20 --hls-segment-attempts 6 --hds-segment-attempts 6"
         End If
 
-        If Leer_Settings("Archivos\Opciones.PELLAREL", "LIVESTREAMER_HLS_HDS_SPEEDUP") = "Habilitado" Then
+        If Leer_Settings("Archivos/Opciones.PELLAREL", "LIVESTREAMER_HLS_HDS_SPEEDUP") = "Habilitado" Then
             Livestreamer.StartInfo.Arguments += " --hls-live-edge 99 --hds-live-edge 99" ' I know, 99.
         Else
             Livestreamer.StartInfo.Arguments += " --hls-live-edge 1 --hds-live-edge 1" ' En teoría era así
@@ -148,7 +148,7 @@ Partial Public Class Inicio
 
         Livestreamer = New Process()
         Livestreamer.StartInfo.UseShellExecute = True
-        Livestreamer.StartInfo.FileName = "Archivos\MPV\youtube-dl.exe"
+        Livestreamer.StartInfo.FileName = "Archivos/MPV/youtube-dl.exe"
 
         ' Posible solución para PERMISSIONDENIED/problema persistente específico del output.
         If IO.File.Exists(ruta_guardado_actual) Then
@@ -183,7 +183,7 @@ Partial Public Class Inicio
         ' PLAYER
         URL_LS = Limpiar_Manejo_Interno_De_String(URL_LS, True)
 
-        Livestreamer.StartInfo.Arguments = Chr(34) & URL_LS & Chr(34) & System.Text.RegularExpressions.Regex.Unescape(parameters_includehost) & " --all-subs --sub-format srt --ffmpeg-location " & Chr(34) & url_trabajo_app & "\Archivos\FFmpeg\ffmpeg.exe" & Chr(34) & " --hls-use-mpegts --no-part --no-cache-dir -f " & Calidad_Actual_YouTubeDL & " -o " & Chr(34) & ruta_guardado_actual & Chr(34) & ".%(ext)s"
+        Livestreamer.StartInfo.Arguments = Chr(34) & URL_LS & Chr(34) & System.Text.RegularExpressions.Regex.Unescape(parameters_includehost) & " --all-subs --sub-format srt --ffmpeg-location " & Chr(34) & url_trabajo_app & "/Archivos/FFmpeg/ffmpeg.exe" & Chr(34) & " --hls-use-mpegts --no-part --no-cache-dir -f " & Calidad_Actual_YouTubeDL & " -o " & Chr(34) & ruta_guardado_actual & Chr(34) & ".%(ext)s"
 
         Livestreamer.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
 
@@ -226,10 +226,10 @@ Partial Public Class Inicio
 
         Livestreamer = New Process()
         Livestreamer.StartInfo.UseShellExecute = True
-        Livestreamer.StartInfo.FileName = "Archivos\Python\Python.exe"
+        Livestreamer.StartInfo.FileName = "Archivos/Python/Python.exe"
 
         ' Parámetros de gestión
-        Livestreamer.StartInfo.Arguments &= Chr(34) & url_trabajo_app & "\Archivos\Streamlink\Streamlink.py" & Chr(34) & " --config " & Chr(34) & url_trabajo_app & "\Archivos\Streamlink\streamlinkrc" & Chr(34) & " --rtmp-rtmpdump " & Chr(34) & url_trabajo_app & "\Archivos\RTMPDump\rtmpdump.exe" & Chr(34) & " --ffmpeg-ffmpeg " & Chr(34) & url_trabajo_app & "\Archivos\FFmpeg\ffmpeg.exe" & Chr(34) & " "
+        Livestreamer.StartInfo.Arguments &= Chr(34) & url_trabajo_app & "/Archivos/Streamlink/Streamlink.py" & Chr(34) & " --config " & Chr(34) & url_trabajo_app & "/Archivos/Streamlink/streamlinkrc" & Chr(34) & " --rtmp-rtmpdump " & Chr(34) & url_trabajo_app & "/Archivos/RTMPDump/rtmpdump.exe" & Chr(34) & " --ffmpeg-ffmpeg " & Chr(34) & url_trabajo_app & "/Archivos/FFmpeg/ffmpeg.exe" & Chr(34) & " "
 
         ' OBTENER HEADERS
         Dim parameters_includehost As String = ""
@@ -276,7 +276,7 @@ Partial Public Class Inicio
         Livestreamer.StartInfo.Arguments &= " --retry-open 5 --hds-timeout 999999 --hls-timeout 999999 --http-stream-timeout 999999 --rtmp-timeout 999999 --stream-timeout 999999"
         Livestreamer.StartInfo.Arguments &= " --http-timeout 40"
 
-        Dim HLSHDS_TTL = Leer_Settings("Archivos\Opciones.PELLAREL", "LIVESTREAMER_HLS_HDS_SEGMENTS_ATTEMPTS")
+        Dim HLSHDS_TTL = Leer_Settings("Archivos/Opciones.PELLAREL", "LIVESTREAMER_HLS_HDS_SEGMENTS_ATTEMPTS")
         If HLSHDS_TTL = "Baja" Then
             Livestreamer.StartInfo.Arguments += " --hls-segment-timeout 5 --hds-segment-timeout 5 --hls-segment-attempts 1 --hds-segment-attempts 1"
         End If
@@ -287,7 +287,7 @@ Partial Public Class Inicio
             Livestreamer.StartInfo.Arguments += " --hls-segment-timeout 20 --hds-segment-timeout 20 --hls-segment-attempts 6 --hds-segment-attempts 6"
         End If
 
-        If Leer_Settings("Archivos\Opciones.PELLAREL", "LIVESTREAMER_HLS_HDS_SPEEDUP") = "Habilitado" Then
+        If Leer_Settings("Archivos/Opciones.PELLAREL", "LIVESTREAMER_HLS_HDS_SPEEDUP") = "Habilitado" Then
             Livestreamer.StartInfo.Arguments += " --hls-live-edge 99 --hds-live-edge 99" ' I know, 99.
         Else
             Livestreamer.StartInfo.Arguments += " --hls-live-edge 1 --hds-live-edge 1" ' En teoría era así
@@ -333,10 +333,10 @@ Partial Public Class Inicio
         Livestreamer.StartInfo.UseShellExecute = False
         Livestreamer.StartInfo.RedirectStandardOutput = True
 
-        Livestreamer.StartInfo.FileName = "Archivos\Python\Python.exe"
+        Livestreamer.StartInfo.FileName = "Archivos/Python/Python.exe"
 
         ' Parámetros de gestión
-        Livestreamer.StartInfo.Arguments &= Chr(34) & url_trabajo_app & "\Archivos\Streamlink\Streamlink.py" & Chr(34) & " --config " & Chr(34) & url_trabajo_app & "\Archivos\Streamlink\streamlinkrc" & Chr(34) & " --rtmp-rtmpdump " & Chr(34) & url_trabajo_app & "\Archivos\RTMPDump\rtmpdump.exe" & Chr(34) & " --ffmpeg-ffmpeg " & Chr(34) & url_trabajo_app & "\Archivos\FFmpeg\ffmpeg.exe" & Chr(34) & " "
+        Livestreamer.StartInfo.Arguments &= Chr(34) & url_trabajo_app & "/Archivos/Streamlink/Streamlink.py" & Chr(34) & " --config " & Chr(34) & url_trabajo_app & "/Archivos/Streamlink/streamlinkrc" & Chr(34) & " --rtmp-rtmpdump " & Chr(34) & url_trabajo_app & "/Archivos/RTMPDump/rtmpdump.exe" & Chr(34) & " --ffmpeg-ffmpeg " & Chr(34) & url_trabajo_app & "/Archivos/FFmpeg/ffmpeg.exe" & Chr(34) & " "
 
         ' OBTENER HEADERS
         Dim parameters_includehost As String = ""

@@ -37,7 +37,7 @@ Partial Public Class Inicio
     Dim CTRL_ESTA_PRESIONADO As Boolean = False
 
     '--------------------SINGLE INSTANCE ENGINE-------------------------
-    Dim NEW_INSTANCE_RESTORE_SENDED As Boolean = False
+    Friend NEW_INSTANCE_RESTORE_SENDED As Boolean = False
 
     '--------------------MAXIMIZAR AYUDAS-------------------------
     Dim LAST_MAXIMIZE_ORDER_REQUIRED As Boolean = False
@@ -98,7 +98,8 @@ Partial Public Class Inicio
 
     ''' <summary>
     ''' Fonts loaded here work only while this collection lives, so it is a form-level field and not
-    ''' a local.
+    ''' a local. Mono draws nothing with a family of this collection, so fonts are made from the
+    ''' installed family of the same name.
     ''' </summary>
     Dim CONTENEDOR_FUENTES_CUSTOM As New System.Drawing.Text.PrivateFontCollection
 

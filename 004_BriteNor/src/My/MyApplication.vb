@@ -13,7 +13,7 @@ Namespace My
                     ' The relative task path resolves against the current directory, so the file
                     ' is written only there; Return keeps just the first argument.
                     If Directory.GetCurrentDirectory() = Global.BriteNor.Inicio.url_trabajo_app Then
-                        File.WriteAllText("Archivos\NEW_PELLAREL_TASK.PELLAREL", v, Encoding.UTF8)
+                        File.WriteAllText("Archivos/NEW_PELLAREL_TASK.PELLAREL", v, Encoding.UTF8)
                         Return
                     End If
                 Next
