@@ -73,6 +73,8 @@ Partial Public Class Inicio
             MsgBox_Custom.AbrirMsgBox(Titulo, URL.Remove(0, "PELLAREL_MSGBOX://".Length), Me)
         ElseIf URL.StartsWith("PELLAREL_CATEGORY_BROWSE://") Then
             Abrir_Categoria(Titulo, URL)
+        ElseIf URL.StartsWith("PELLAREL_SETTING://") Then
+            Cambiar_Opcion(Titulo, URL)
         ElseIf URL = "PELLAREL_OPEN_SOURCE://localfolder" Then
             If FolderBrowserDialog1.ShowDialog(Me) = DialogResult.OK Then Buscar_CarpetasyArchivos_A_VisordeListas(FolderBrowserDialog1.SelectedPath)
         ElseIf URL = "PELLAREL_OPEN_SOURCE://url" Then
@@ -116,9 +118,56 @@ Partial Public Class Inicio
             BW_CargarCodigo_Lista.RunWorkerAsync("Archivos/Favoritos.m3u")
         Else
             If CATEGORIAS_BARRA_NAVEGACION.ContainsKey(Categoria) Then Categoria = CATEGORIAS_BARRA_NAVEGACION(Categoria)
-            File.WriteAllText(Obtener_PELLAREL_TMP_LIST_ACTUAL(), My.Resources.ResourceManager.GetString(Categoria), Encoding.UTF8)
+            ' The lists show the version read at start and, in [PELLAREL_SETTING=NAME], a setting's value.
+            Dim Lista As String = My.Resources.ResourceManager.GetString(Categoria).Replace("[PELLAREL_VERSION]", version_compilacion)
+            Lista = Regex.Replace(Lista, "\[PELLAREL_SETTING=(\w+)\]", Function(Ajuste) Leer_Settings("Archivos/Opciones.PELLAREL", Ajuste.Groups(1).Value))
+            File.WriteAllText(Obtener_PELLAREL_TMP_LIST_ACTUAL(), Lista, Encoding.UTF8)
             BW_CargarCodigo_Lista.RunWorkerAsync(Obtener_PELLAREL_TMP_LIST_ACTUAL())
         End If
+    End Sub
+
+    ''' <summary>
+    ''' A setting of the Options lists, "PELLAREL_SETTING://NAME=value|value|...": offers its values,
+    ''' stores the one chosen and applies it at once where the program has a method for it; the
+    ''' rest is read at the next play or start. "Elegir archivo" and "Elegir color" ask for a file
+    ''' or a colour instead. The list is shown again with the new value.
+    ''' </summary>
+    Sub Cambiar_Opcion(Titulo As String, URL As String)
+        On Error Resume Next
+        Dim Nombre As String = URL.Remove(0, "PELLAREL_SETTING://".Length)
+        Dim Valores As String = Nombre.Remove(0, Nombre.IndexOf("=") + 1)
+        Nombre = Nombre.Remove(Nombre.IndexOf("="))
+        Dim Valor As String = MenuAccionesSimples.AbrirInputBox(Titulo, Valores.Replace("|", vbCrLf), Leer_Settings("Archivos/Opciones.PELLAREL", Nombre), Me)
+        If Valor = "Elegir archivo" Then
+            Valor = If(OpenFileDialog1.ShowDialog(Me) = DialogResult.OK, OpenFileDialog1.FileName, "")
+        ElseIf Valor = "Elegir color" Then
+            Dim Selector As New ColorDialog
+            Valor = If(Selector.ShowDialog(Me) = DialogResult.OK, "PELLAREL_CUSTOM_COLOR_" & Selector.Color.ToArgb, "")
+        End If
+        If Valor = "" Then Exit Sub
+        Escribir_Settings("Archivos/Opciones.PELLAREL", Nombre, Valor)
+        Select Case Nombre
+            Case "PELLAREL_APP_COLOR", "PELLAREL_BACKGROUND_IMAGE", "PELLAREL_BACKGROUND_IMAGE_LAYOUT"
+                ' As at start: the list viewer takes the colour back from the window.
+                Cambiar_Color_Aplicacion(Leer_Settings("Archivos/Opciones.PELLAREL", "PELLAREL_APP_COLOR"))
+                Actualizar_BackgroundImageLayout_VisorListasPublico()
+                Actualizar_BackgroundImage_VisorListasPublico()
+            Case "PELLAREL_GENERIC_ICONS_COLOR"
+                MANEJAR_COLOR_ICONOS_GENERICOS_BYSETTINGS(Valor)
+            Case "ITEM_SIZE"
+                Definir_Tamaño_Items()
+            Case "ITEM_STYLE"
+                Definir_Estilo_Items()
+            Case "PELLAREL_CAMBIAR_INDICADOR_CARGA"
+                RevisarHolidays()
+            Case "PELLAREL_ANIMAR_INDICADOR_CARGA"
+                Actualizar_AnimarIndicadorCarga()
+            Case "PELLAREL_ESTADO_INICIAL"
+                WindowState = If(Valor = "Maximizado", FormWindowState.Maximized, FormWindowState.Normal)
+            Case "EJECUTAR_AL_INICIO"
+                ManejarInicioWindowsBriteNor()
+        End Select
+        ItemLista_Fake_Click(Obtener_Nombre_Historial(), Obtener_URL_Historial(), New MouseEventArgs(MouseButtons.Left, 0, 0, 0, 0))
     End Sub
 
     ''' <summary>

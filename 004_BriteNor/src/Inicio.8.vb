@@ -245,6 +245,8 @@ Partial Public Class Inicio
             VisorListasPublico.BackColor = Color.FromArgb(200, VisorListasPublico.BackColor.R, VisorListasPublico.BackColor.G, VisorListasPublico.BackColor.B)
         Else
             VisorListasPublico.BackColor = Nothing
+            VISORLISTASPUBLICO_BACKGROUNDIMAGE_ACTUAL = Nothing
+            VisorListasPublico.BackgroundImage = Nothing
         End If
     End Function
     Function Actualizar_BackgroundImageLayout_VisorListasPublico()
