@@ -94,7 +94,8 @@ Partial Public Class Inicio
     End Sub
 
     ''' <summary>
-    ''' Opens a category of the navigation bar, or a list held in the program's resources.
+    ''' Opens a category of the navigation bar, or a list held in the program's resources. Its
+    ''' category and full-search markers (a group of the favourites) go to the viewer's tag.
     ''' </summary>
     Sub Abrir_Categoria(Titulo As String, URL As String)
         Dim Categoria As String = URL.Remove(0, "PELLAREL_CATEGORY_BROWSE://".Length)
@@ -102,8 +103,8 @@ Partial Public Class Inicio
             Buscar_CarpetasyArchivos_A_VisordeListas("Listas")
             Exit Sub
         End If
-        Agregar_TAG_Item(VisorListasPublico.Tag, "CATEGORIA_LISTA_ACTUAL_SELECCIONADA", "")
-        Agregar_TAG_Item(VisorListasPublico.Tag, "FULLSEARCH_LISTA_ACTUAL_SELECCIONADA", "")
+        Agregar_TAG_Item(VisorListasPublico.Tag, "CATEGORIA_LISTA_ACTUAL_SELECCIONADA", Extraer_Marcador(Categoria, "PELLAREL_LIST_SELECTED_CATEGORY"))
+        Agregar_TAG_Item(VisorListasPublico.Tag, "FULLSEARCH_LISTA_ACTUAL_SELECCIONADA", Extraer_Marcador(Categoria, "PELLAREL_LIST_SELECTED_FULLSEARCH"))
         Agregar_TAG_Item(VisorListasPublico.Tag, "ULTIMA_LINEA_INDEXADA", 0)
         Agregar_Al_Historial(Titulo, URL)
         If Categoria = "Button9" Then
@@ -247,6 +248,8 @@ Partial Public Class Inicio
         THREADSAFE_CALL(Sub()
                             toolstrip3.Visible = True
                             toolstriplabel5.Text = "Cargando lista"
+                            ' The next idle tick of Requisador_Perrito names the tab from the history.
+                            TEXTO_YA_ESTABLECIDO = False
                             VisorListasPublico.Controls.Clear()
                             Historial = Obtener_URL_Historial(True)
                         End Sub)

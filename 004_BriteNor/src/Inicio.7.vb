@@ -317,7 +317,7 @@ Partial Public Class Inicio
         ' Does nothing until HABILITAR_ULTIMA_PESTAÑA_CLICKEADA_TextChanged is set.
         If HABILITAR_ULTIMA_PESTAÑA_CLICKEADA_TextChanged Then
             ' The history button is shown only when there is a previous entry to go back to.
-            If Historial_Navegacion.Items.Count > 1 Then TAB_HISTORY_BUTTON.Show() Else : TAB_HISTORY_BUTTON.Hide()
+            If Historial_Navegacion.Items.Count > 1 Then TAB_HISTORY_BUTTON.Show() Else TAB_HISTORY_BUTTON.Hide()
             AcomodarNavegacionPestañas()
             If reproductor_esta_cargando = False And Descargador_HTML.IsBusy = False And BW_Plugins.IsBusy = False And BW_CargarCodigo_Lista.IsBusy = False Then
                 If Historial_Navegacion.Items.Count > 0 Then

@@ -14,7 +14,7 @@ Public Class MenuAccionesSimples
         End If
         Using ventana As New MenuAccionesSimples
             ventana.Text = titulo
-            For Each opcion In opciones.Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+            For Each opcion In opciones.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.RemoveEmptyEntries)
                 ventana.ListBox1.Items.Add(opcion)
             Next
             ventana.ListBox1.SelectedItem = valor

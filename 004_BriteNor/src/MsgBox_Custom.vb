@@ -14,6 +14,9 @@ Public Class MsgBox_Custom
         Using ventana As New MsgBox_Custom
             ventana.Text = titulo
             ventana.Label1.Text = mensaje
+            ' A longer message, such as a guide, makes the box taller, up to the screen's height.
+            Dim alto = TextRenderer.MeasureText(mensaje, ventana.Label1.Font, New Size(ventana.Label1.Width - 20, 0), TextFormatFlags.WordBreak).Height + 20
+            If alto > ventana.Label1.Height Then ventana.Height = Math.Min(ventana.Height + alto - ventana.Label1.Height, Screen.PrimaryScreen.WorkingArea.Height)
             Return ventana.ShowDialog(owner)
         End Using
     End Function

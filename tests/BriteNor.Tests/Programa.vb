@@ -54,6 +54,13 @@ Public Class Programa
         End If
         Contestador.Start()
         Dialogos.Clear()
+        ' A closed window's timers run on (the form does not dispose its components) and would act
+        ' on this window's folder: its task file, its settings.
+        If Global.BriteNor.My.MyProject.Forms.m_Inicio IsNot Nothing Then
+            For Each reloj In CType(Campo(Global.BriteNor.My.MyProject.Forms.m_Inicio, "components"), ComponentModel.IContainer).Components.OfType(Of Timer)()
+                reloj.Stop()
+            Next
+        End If
         Global.BriteNor.My.MyProject.Forms.Inicio = Nothing
         Inicio.url_trabajo_app = carpeta
         Dim ventana = Global.BriteNor.My.MyProject.Forms.Inicio
