@@ -13,6 +13,9 @@ parte 001_VALDEFEN/src/VALDEFEN.vbproj VALDEFEN
 parte 003_PELLARELPLUGINSTORE/src/PELLAREL_PLUGIN_STORE.csproj PELLAREL_PLUGIN_STORE
 parte 002_MAINPELLARELUPDATE/src/MAINPELLARELUPDATE.vbproj MAIN_PELLAREL_UPDATE
 parte 004_BriteNor/src/BriteNor.vbproj BriteNor
+# The plugin store is dropped into BriteNor's Plugins folder, where BriteNor installs it.
+mkdir -p out/BriteNor/Plugins
+cp out/PELLAREL_PLUGIN_STORE/PELLAREL_PLUGIN_STORE.dll out/BriteNor/Plugins/
 # The stand-ins in stubs/ build with BriteNor, into stubs/bin/.
 mkdir -p out/MAIN_PELLAREL_UPDATE/Archivos/7zip
 cp stubs/bin/7za/7za.exe out/MAIN_PELLAREL_UPDATE/Archivos/7zip/

@@ -544,6 +544,7 @@ Partial Public Class Inicio
                 If BW_EPG.IsBusy = False Then
 
                     XML_Reader.Close()
+                    IO.Directory.CreateDirectory(url_trabajo_app & "/EPG")
                     IO.File.WriteAllText(url_trabajo_app & "/EPG/" & "PELLAREL_TEMP_EPG_PLUGIN", RESPUESTA_PLUGIN, Encoding.UTF8)
                     BW_EPG.RunWorkerAsync(url_trabajo_app & "/EPG/" & "PELLAREL_TEMP_EPG_PLUGIN")
                     Exit Sub
