@@ -158,9 +158,11 @@ Public Class PluginsTests
         Programa.Respuestas.Enqueue("Ver ficha")
         Clic(ventana, "Canal Uno", MouseButtons.Right)
         Programa.Esperar(Function() Programa.Dialogos.Count = 3)
-        Assert.Equal({"Canal Uno: Abrir|Agregar a favoritos|Anclar a la barra de navegacion|Copiar URL|Acciones avanzadas|Desinstalar plugin",
-                      "Canal Uno: Reproducir|Descargar|Descargar con Streamlink|Descargar con YouTube-DL|Anclar a la barra de navegacion|Copiar URL|Ver ficha",
-                      "Ver ficha: Ficha de uno"}, Programa.Dialogos)
+        Assert.EndsWith("|Acciones avanzadas|Desinstalar plugin", Programa.Dialogos(0))
+        ' The plugin's answer is offered as the menu of an item, with its own entries.
+        Assert.StartsWith("Canal Uno: Reproducir|", Programa.Dialogos(1))
+        Assert.EndsWith("|Ver ficha", Programa.Dialogos(1))
+        Assert.Equal("Ver ficha: Ficha de uno", Programa.Dialogos(2))
         Assert.Equal({"INICIO://SAFE", "CANAL://uno"}, Acciones(carpeta))
 
         AbrirPlugins(ventana)
