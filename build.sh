@@ -16,3 +16,8 @@ parte 004_BriteNor/src/BriteNor.vbproj BriteNor
 # The stand-ins in stubs/ build with BriteNor, into stubs/bin/.
 mkdir -p out/MAIN_PELLAREL_UPDATE/Archivos/7zip
 cp stubs/bin/7za/7za.exe out/MAIN_PELLAREL_UPDATE/Archivos/7zip/
+# The components its updater would fetch into BriteNor's Archivos/.
+mkdir -p out/BriteNor/Archivos/MPV out/BriteNor/Archivos/Python out/BriteNor/Archivos/NodeJS
+cp stubs/bin/mpv/mpv.exe stubs/bin/youtube-dl/youtube-dl.exe out/BriteNor/Archivos/MPV/
+cp stubs/bin/Streamlink/Python.exe out/BriteNor/Archivos/Python/
+cp stubs/bin/Peerflix/node.exe out/BriteNor/Archivos/NodeJS/
