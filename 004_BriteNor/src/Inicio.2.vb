@@ -343,6 +343,17 @@ Partial Public Class Inicio
         On Error Resume Next
         '// Para modificar el Item de Descargas desde el Monitor (por ejemplo la cantidad de descargas)
         Me.Invoke(Sub()
+                      ' One row a download process, keyed by its PID: name, state, file.
+                      Dim Item_Descarga As ListViewItem = Descargas.ListView1.Items(PID)
+                      If Item_Descarga Is Nothing Then
+                          Item_Descarga = Descargas.ListView1.Items.Add(PID, ObtenerNombreItemDescarga(ACTUALIZACION_FILENAME), -1)
+                          Item_Descarga.SubItems.AddRange({"", ""})
+                      End If
+                      If Not String.IsNullOrEmpty(Estado) Then Item_Descarga.SubItems(1).Text = Estado
+                      If Not String.IsNullOrEmpty(ACTUALIZACION_FILENAME) Then
+                          Item_Descarga.Text = ObtenerNombreItemDescarga(ACTUALIZACION_FILENAME)
+                          Item_Descarga.SubItems(2).Text = ACTUALIZACION_FILENAME
+                      End If
                   End Sub)
     End Sub
     Public Sub ProcessOutputHandler_Reproduccion(ByVal sendingProcess As System.Diagnostics.Process,

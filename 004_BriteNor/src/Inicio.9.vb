@@ -136,7 +136,7 @@ Partial Public Class Inicio
         SaveFileDialog1.FileName = CleanInput(Titulo)
         SaveFileDialog1.Filter = "Video | *.*"
 
-        Dim result1 = SaveFileDialog1.ShowDialog(Me)
+        Dim result1 = Invoke(Function() SaveFileDialog1.ShowDialog(Me))
         If result1 = DialogResult.OK Then
             ruta_guardado_actual = SaveFileDialog1.FileName
             ruta_guardado_actual = IO.Path.Combine(IO.Path.GetDirectoryName(ruta_guardado_actual), IO.Path.GetFileName(ruta_guardado_actual).Replace(".", ""))
@@ -215,7 +215,7 @@ Partial Public Class Inicio
             SaveFileDialog1.Filter = "Video MP4 | *.mp4"
         End If
 
-        Dim result1 = SaveFileDialog1.ShowDialog(Me)
+        Dim result1 = Invoke(Function() SaveFileDialog1.ShowDialog(Me))
         If result1 = DialogResult.OK Then
             ruta_guardado_actual = SaveFileDialog1.FileName
         Else
