@@ -18,7 +18,7 @@ Public Class Medios
     Private Shared ReadOnly Puerto As Integer = Servir()
     Private Shared Contestador As Timer
 
-    ''' <summary>The server's address of a file: video.mp4, live/master.m3u8 (240p and 720p), live/240.m3u8, live/vivo.m3u8 (live).</summary>
+    ''' <summary>The server's address of a file: video.mp4, live/master.m3u8 (audio only, 240p, 720p), live/240.m3u8, live/vivo.m3u8 (live).</summary>
     Public Shared Function Url(ruta As String) As String
         Return "http://127.0.0.1:" & Puerto & "/" & ruta
     End Function
@@ -54,10 +54,19 @@ Public Class Medios
         Return ventana
     End Function
 
-    ''' <summary>The player BriteNor started last, once the status bar says it is loading.</summary>
+    ''' <summary>The player BriteNor started last, once it runs and the status bar says it is loading.</summary>
     Public Shared Function Reproductor(ventana As Inicio) As Process
-        Programa.Esperar(Function() ventana.toolstriplabel5.Text = "Cargando reproductor")
+        Programa.Esperar(Function() ventana.toolstriplabel5.Text = "Cargando reproductor" AndAlso Vivo(CType(Programa.Campo(ventana, "MPV_Player"), Process)))
         Return CType(Programa.Campo(ventana, "MPV_Player"), Process)
+    End Function
+
+    Private Shared Function Vivo(proceso As Process) As Boolean
+        Try
+            Return Not proceso.HasExited
+        Catch ex As InvalidOperationException
+            ' Not started yet.
+            Return False
+        End Try
     End Function
 
     ''' <summary>Ends a process started by a test, and waits until BriteNor is free again.</summary>

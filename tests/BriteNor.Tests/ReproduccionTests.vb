@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports BriteNor
 
 ''' <summary>
@@ -97,10 +96,10 @@ Public Class ReproduccionTests
         Dim reproductor = Medios.Reproductor(ventana)
         Dim streamlink = CType(Programa.Campo(ventana, "Livestreamer"), Process)
         Dim procesos = CType(Programa.Campo(ventana, "Lista_Procesos_Reproduccion"), List(Of String))
+        Programa.Esperar(Function() procesos.Contains(reproductor.Id & ":" & streamlink.Id))
         Assert.Equal("¿Que calidad prefieres?: 64k (worst)|240p|720p (best)", Programa.Dialogos.Single())
         Assert.Contains(" ""hls://" & Medios.Url("live/master.m3u8") & """ 240p ", streamlink.StartInfo.Arguments)
         Assert.Matches(" ""http://127\.0\.0\.1:\d+/""$", reproductor.StartInfo.Arguments)
-        Assert.Contains(reproductor.Id & ":" & streamlink.Id, procesos)
         Medios.Terminar(ventana, reproductor, streamlink)
     End Sub
 
@@ -136,6 +135,7 @@ Public Class ReproduccionTests
 
         Dim reproductor = Medios.Reproductor(ventana)
         Dim procesos = CType(Programa.Campo(ventana, "Lista_Procesos_Reproduccion"), List(Of String))
+        Programa.Esperar(Function() procesos.Count = 1)
         Dim peerflix = Process.GetProcessById(CInt(procesos.Single().Split(":"c)(1)))
         Assert.EndsWith(" """ & torrent & """ -f """ & destino & """", CType(Programa.Campo(ventana, "Livestreamer"), Process).StartInfo.Arguments)
         Assert.Equal(reproductor.Id & ":" & peerflix.Id, procesos.Single())
