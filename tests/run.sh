@@ -10,6 +10,6 @@ fallo=0
 for proyecto in tests/*/*.*proj; do
     nombre=$(basename "${proyecto%.*}")
     dotnet build "$proyecto" -c Release -nologo -v q
-    mono "$runner" "$(dirname "$proyecto")/bin/Release/net48/$nombre.dll" -parallel none -noshadow || fallo=1
+    timeout 1200 mono "$runner" "$(dirname "$proyecto")/bin/Release/net48/$nombre.dll" -parallel none -noshadow || fallo=1
 done
 exit $fallo
