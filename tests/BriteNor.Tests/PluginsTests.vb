@@ -158,7 +158,7 @@ Public Class PluginsTests
         Programa.Respuestas.Enqueue("Ver ficha")
         Clic(ventana, "Canal Uno", MouseButtons.Right)
         Programa.Esperar(Function() Programa.Dialogos.Count = 3)
-        Assert.EndsWith("|Acciones avanzadas|Desinstalar plugin", Programa.Dialogos(0))
+        Assert.EndsWith("|Copiar URL|Acciones avanzadas", Programa.Dialogos(0))
         ' The plugin's answer is offered as the menu of an item, with its own entries.
         Assert.StartsWith("Canal Uno: Reproducir|", Programa.Dialogos(1))
         Assert.EndsWith("|Ver ficha", Programa.Dialogos(1))
@@ -168,6 +168,7 @@ Public Class PluginsTests
         AbrirPlugins(ventana)
         Programa.Respuestas.Enqueue("Desinstalar plugin")
         Clic(ventana, "Lista de prueba", MouseButtons.Right)
+        Assert.EndsWith("|Acciones avanzadas|Desinstalar plugin", Programa.Dialogos(3))
         Assert.False(Directory.Exists(Path.Combine(carpeta, "Plugins/PRUEBA")))
         Programa.Respuestas.Enqueue("Desinstalar plugin")
         Clic(ventana, "Lista de prueba", MouseButtons.Right)
