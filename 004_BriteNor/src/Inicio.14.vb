@@ -242,8 +242,10 @@ Partial Public Class Inicio
             End If
             Acciones.Add("Anclar a la barra de navegacion")
             Acciones.Add("Copiar URL")
-            If URL.StartsWith("PELLAREL_PLUGIN_") Then Acciones.Add("Acciones avanzadas")
-            If URL.StartsWith("PELLAREL_PLUGIN_") And URL.EndsWith("://INICIO://SAFE") Then Acciones.Add("Desinstalar plugin")
+            If URL.StartsWith("PELLAREL_PLUGIN_") Then
+                Acciones.Add("Acciones avanzadas")
+                If URL.EndsWith("://INICIO://SAFE") Then Acciones.Add("Desinstalar plugin")
+            End If
         End If
         Acciones.AddRange(Contextuales.Keys)
         If Acciones.Count = 0 Then Exit Sub
