@@ -26,8 +26,8 @@ Public Class Form1
             ' -y answers every overwrite prompt, since the hidden window has no one to answer it;
             ' -o takes the path with no space after it.
             EjecutarYEsperar("Archivos/7zip/7za.exe", "-y x " + CARPETA + " -o" + DESTINO)
-            'ELIMINAR UPDATER ZIPPEADO DESPUES DE HACER SU TRABAJO
-            File.Delete("Archivos/Updater/MAIN_PELLAREL_UPDATE.zip")
+            'ELIMINAR UPDATER ZIPPEADO DESPUES DE HACER SU TRABAJO; si 7za falla se conserva para otro intento
+            If umaka.ExitCode = 0 Then File.Delete("Archivos/Updater/MAIN_PELLAREL_UPDATE.zip")
             'VOLVER A ABRIR MAIN_PELLAREL CUANDO EL UPDATER TERMINE
             Process.Start("BriteNor.exe")
         End If

@@ -186,9 +186,9 @@ namespace PELLAREL_PLUGIN_STORE
                 IEnumerable<char> f = name.Intersect(Path.GetInvalidFileNameChars());
                 if (f.Any())
                 {
-                    // The index is offset by the directory length so that it points into the full
-                    // input. Strings.Len returns 0 for a null path.
-                    firstCharIndex = Microsoft.VisualBasic.Strings.Len(path) + name.IndexOf(f.First());
+                    // The index is offset by the text before the file name, the separator included,
+                    // so that it points into the full input.
+                    firstCharIndex = fileName.Length - name.Length + name.IndexOf(f.First());
                     return false;
                 }
                 else

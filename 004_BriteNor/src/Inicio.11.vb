@@ -77,6 +77,7 @@ Partial Public Class Inicio
                                 ' skipped.
                                 CType(VisorListasPublico.Controls(index), Button).Image = New Bitmap(LogoResize(LogoResource, TAMAÑO_ITEMS, TAMAÑO_ITEMS, 6))
                             End If
+                            LogoResource.Dispose()
                         End Using
 
 
@@ -102,6 +103,7 @@ Partial Public Class Inicio
                         Using Logostreambase As New IO.FileStream(Logo, IO.FileMode.Open)
                             Dim Logobase As New Bitmap(Logostreambase)
                             CType(VisorListasPublico.Controls(index), Button).Image = New Bitmap(LogoResize(Logobase, TAMAÑO_ITEMS, TAMAÑO_ITEMS, 6))
+                            Logobase.Dispose()
                         End Using
                     End If
 
@@ -288,11 +290,15 @@ Partial Public Class Inicio
 
         End With
 
-        ' There is no timeout here. The loop ends only after the handler sees a name line or a
-        ' closing response tag. It must run off the UI thread, because the handler's exit request
-        ' goes through Invoke and would wait forever on a blocked UI thread.
+        ' There is no timeout here. The loop ends after the handler sees a name line or a closing
+        ' response tag, or once the helper has exited and its output has been read. It must run
+        ' off the UI thread, because the handler's exit request goes through Invoke and would wait
+        ' forever on a blocked UI thread.
         While DEVOLUCION_PLUGINS_PARSER_READY = False
-            Thread.Sleep(100)
+            If PLUGINS_PARSER_PROCESS.WaitForExit(100) Then
+                PLUGINS_PARSER_PROCESS.WaitForExit()
+                Exit While
+            End If
         End While
         Return DEVOLUCION_PLUGINS_PARSER_STRING
 

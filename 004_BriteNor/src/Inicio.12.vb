@@ -96,7 +96,9 @@ Partial Public Class Inicio
                 ' because the launcher PID no longer exists, the assignment is skipped and the
                 ' launcher counts as exited.
                 Dim EstadoCMD_PADRE = True
-                EstadoCMD_PADRE = Process.GetProcessById(Id_proceso_madre_lanzador).HasExited
+                Dim Proceso_Madre As Process = Process.GetProcessById(Id_proceso_madre_lanzador)
+                EstadoCMD_PADRE = Proceso_Madre.HasExited
+                Proceso_Madre.Dispose()
                 If EstadoCMD_PADRE = True Then
                     ' Everything after the first colon is the console PID list.
                     Dim Id_procesos_consola_cacher = CadenaProcesos.Remove(0, CadenaProcesos.IndexOf(":") + 1)

@@ -307,6 +307,7 @@ Partial Public Class Inicio
             ' Style 1 opens the target in a normal window.
             shortcut.WindowStyle = 1
             shortcut.Save()
+            Return True
         Catch ex As Exception
             Console.WriteLine("Error al crear acceso directo")
         End Try

@@ -183,9 +183,9 @@ Partial Public Class Inicio
             Controls.Add(PerritoCargando_Panel)
             Requisador_Perrito.Start()
             Actualizar_AnimarIndicadorCarga()
-            ' Output handlers run on thread-pool threads and set control properties such as
-            ' toolstrip3.Visible. With this check turned off for the whole application, those
-            ' calls raise no cross-thread exception.
+            ' Background workers set control properties such as toolstrip3.Visible. With this
+            ' check turned off for the whole application, those calls raise no cross-thread
+            ' exception.
             Control.CheckForIllegalCrossThreadCalls = False
             VisorListasPublico.AutoScroll = True
             ' Children of Panel1–3 are taken out of the Tab order.
@@ -359,6 +359,11 @@ Partial Public Class Inicio
     Public Sub ProcessOutputHandler_Reproduccion(ByVal sendingProcess As System.Diagnostics.Process,
         ByVal outLine As System.Diagnostics.DataReceivedEventArgs)
         On Error Resume Next
+        ' Lines arrive on a thread-pool thread and are handled on the window's thread, in order.
+        If InvokeRequired Then
+            BeginInvoke(New Action(Of Process, DataReceivedEventArgs)(AddressOf ProcessOutputHandler_Reproduccion), sendingProcess, outLine)
+            Exit Sub
+        End If
         ' An empty FileName makes every further output line of this process do nothing, which is
         ' why the retry below clears it.
         If String.IsNullOrEmpty(sendingProcess.StartInfo.FileName) Then Exit Sub

@@ -25,6 +25,11 @@ Partial Public Class Inicio
 
     Public Sub ProcessOutputHandler_Descarga(sendingProcess As Process, outLine As DataReceivedEventArgs)
         On Error Resume Next
+        ' Lines arrive on a thread-pool thread and are handled on the window's thread, in order.
+        If InvokeRequired Then
+            BeginInvoke(New Action(Of Process, DataReceivedEventArgs)(AddressOf ProcessOutputHandler_Descarga), sendingProcess, outLine)
+            Exit Sub
+        End If
         ' An empty FileName marks a helper whose item has already been relaunched. Any lines it
         ' prints after that are ignored here.
         If String.IsNullOrEmpty(sendingProcess.StartInfo.FileName) Then
@@ -118,14 +123,14 @@ Partial Public Class Inicio
                 End If
             End If
             If sendingProcess.StartInfo.FileName.ToLower.EndsWith("youtube-dl.exe") Then  'http://stackoverflow.com/questions/28804169/how-to-capture-console-output-with-the-exact-same-timing-using-youtube-dl
-                If textOutputt.Contains("[download]") And textOutputt.Contains("% of ") And textOutputt.Contains(" ETA ") Or textOutputt.Contains(" at ") Then
+                If textOutputt.Contains("[download]") And (textOutputt.Contains("% of ") And textOutputt.Contains(" ETA ") Or textOutputt.Contains(" at ")) Then
                         If sendingProcess.StartInfo.Verb <> "STATE_OK" Then
                             sendingProcess.StartInfo.Verb = "STATE_OK"
                             Lista_Procesos_Reproduccion.Add(sendingProcess.Id & ":")
                         End If
                         Dim TrimmedLine As String = "Desconocido"
 
-                    If textOutputt.Contains(textOutputt.Contains("% of ") And textOutputt.Contains(" ETA ")) Then
+                    If textOutputt.Contains("% of ") And textOutputt.Contains(" ETA ") Then
                         ' Take the same sample line. Cutting after the first "%" and then after
                         ' the last space gives "45.3%".
                         TrimmedLine = textOutputt.Remove(textOutputt.IndexOf("%") + 1)
@@ -567,7 +572,7 @@ Partial Public Class Inicio
         Dim mensaje As Task(Of String) = Me.Descargador_HTML.UploadStringTaskAsync(URL, POST)
         ' This pumps the message loop until the upload finishes, so other UI events can run in the
         ' middle of this call.
-        While Not mensaje.IsCompleted
+        While mensaje IsNot Nothing AndAlso Not mensaje.IsCompleted
             Application.DoEvents()
         End While
         Return mensaje.Result

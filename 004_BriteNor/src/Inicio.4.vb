@@ -111,7 +111,7 @@ Partial Public Class Inicio
 
             LanzarDescargaYouTubeDL(ultimo_item_lista_clickeado.text, url_a_reproducir)
         Else
-            Me.toolstriplabel5.Text = "Analizando datos externos (Streamlink)"
+            THREADSAFE_CALL(Sub() Me.toolstriplabel5.Text = "Analizando datos externos (Streamlink)")
 
             '***************INICIO DE VERIFICACION CON STREAMLINK*****************
             Dim resultado_stream_link As String = ObtenerOutputProceso_INSTANT("Archivos/Python/Python.exe", Chr(34) & url_trabajo_app & "/Archivos/Streamlink/Streamlink.py" & Chr(34) & " --can-handle-url-no-redirect " & Chr(34) & url_a_reproducir.Replace(Chr(34), "%22") & Chr(34), True)

@@ -230,6 +230,16 @@ Partial Public Class Inicio
                                     End Sub))
     End Sub
 
+    ''' <summary>
+    ''' Shows the status bar with the given text. Workers call this instead of setting the controls.
+    ''' </summary>
+    Sub MostrarEstado_THREADSAFE(Texto As String)
+        Me.Invoke(New MethodInvoker(Sub()
+                                        toolstrip3.Visible = True
+                                        toolstriplabel5.Text = Texto
+                                    End Sub))
+    End Sub
+
     Function Obtener_PELLAREL_TMP_LIST_ACTUAL() As String
         ' CreateDirectory does nothing when the folder exists. Each viewer gets its own .m3u file
         ' named after the control.

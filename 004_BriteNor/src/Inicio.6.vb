@@ -110,6 +110,10 @@ Partial Public Class Inicio
             GRAFICOS_x.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
             GRAFICOS_x.FillRectangle(PINCEL2_x, 0, 0, AnchoBMP_x, AltoBMP_x)
             GRAFICOS_x.DrawString(Texto_x, Fuente_x, PINCEL_x, PUNTO_INICIAL_x)
+            GRAFICOS_x.Dispose()
+            PINCEL_x.Dispose()
+            PINCEL2_x.Dispose()
+            Fuente_x.Dispose()
             Return IMAGEN_A_CREAR_x
         Catch ex As Exception
             Return Nothing
@@ -215,7 +219,9 @@ Partial Public Class Inicio
             Agregar_TAG_Item(bto.Tag, "CODIGO_M3U", CODIGO_M3U)
         End If
         If Not Imagen Is Nothing Then
-            bto.Image = LogoResize(New Bitmap(Imagen), TAMAÑO_ITEMS, TAMAÑO_ITEMS, 6)
+            Dim Copia_Imagen As New Bitmap(Imagen)
+            bto.Image = LogoResize(Copia_Imagen, TAMAÑO_ITEMS, TAMAÑO_ITEMS, 6)
+            Copia_Imagen.Dispose()
         End If
         bto.TextAlign = Button8.TextAlign
         bto.ImageAlign = Button8.ImageAlign
@@ -351,8 +357,7 @@ Partial Public Class Inicio
         ' reproductor_esta_cargando acts as the busy flag shared with the player, and it is set
         ' for the duration of the guide parse.
         If Not reproductor_esta_cargando And Not Descargador_HTML.IsBusy And Not BW_Plugins.IsBusy And Not BW_CargarCodigo_Lista.IsBusy Then
-            toolstrip3.Visible = True
-            toolstriplabel5.Text = "Obteniendo EPG"
+            MostrarEstado_THREADSAFE("Obteniendo EPG")
             reproductor_esta_cargando = True
 
             Dim Link As String = e.Argument
@@ -434,7 +439,11 @@ Partial Public Class Inicio
 
                 Dim RomperControlx As Boolean
                 RomperControlx = False
-                While XML_Reader.Read() = True And RomperControlx = False
+                ' ReadOuterXml leaves the reader on the node after the programme, which may be the
+                ' next programme; the loop then looks at that node before reading on.
+                Dim Nodo_Ya_Leido As Boolean = False
+                While (Nodo_Ya_Leido OrElse XML_Reader.Read()) And RomperControlx = False
+                    Nodo_Ya_Leido = False
                     If XML_Reader.name = "programme" Then
 
                         Dim Attr_Channel As String = XML_Reader.GetAttribute("channel")
@@ -450,19 +459,20 @@ Partial Public Class Inicio
                                 End If
                                 Dim Attr_Start, Attr_Stop As String
                                 Attr_Start = XML_Reader.GetAttribute("start")
-                                Dim TimeZone As String = Attr_Start.Remove(0, Attr_Start.IndexOf(" ") + 1).Replace("0", "")
+                                ' The offset "+hhmm" is read as hours, so "+0530" gives 5.5.
+                                Dim TimeZone As String = Attr_Start.Remove(0, Attr_Start.IndexOf(" ") + 1)
+                                TimeZone = CInt(TimeZone) \ 100 + (CInt(TimeZone) Mod 100) / 60
                                 Attr_Start = Attr_Start.Remove(Attr_Start.IndexOf(" "))
                                 Attr_Stop = XML_Reader.GetAttribute("stop")
                                 Attr_Stop = Attr_Stop.Remove(Attr_Stop.IndexOf(" "))
                                 Dim DIFERENCIA_TIMEZONES_LOCAL As String
-                                ' Zeros and colons are stripped from both offsets, so "+0100" in
-                                ' the file reads as 1 and a local "02:00:00" reads as 2. With
-                                ' those values the displayed times get +1 hour and the reference
-                                ' time gets -1 hour, moving "now" into the file's zone and the
-                                ' results back into local time.
-                                DIFERENCIA_TIMEZONES_LOCAL = TimeZoneInfo.Local.GetUtcOffset(DateTime.UtcNow).ToString.Replace("0", "").Replace(":", "")
-                                Dim DIFERENCIA_TIMEZONES_PARA_AGREGAR_A_TIEMPOS As String = CInt(DIFERENCIA_TIMEZONES_LOCAL) - CInt(TimeZone)
-                                DIFERENCIA_TIMEZONES_LOCAL = CInt(TimeZone) - CInt(DIFERENCIA_TIMEZONES_LOCAL)
+                                ' Both offsets are in hours, so "+0100" in the file reads as 1 and
+                                ' a local "02:00:00" reads as 2. With those values the displayed
+                                ' times get +1 hour and the reference time gets -1 hour, moving
+                                ' "now" into the file's zone and the results back into local time.
+                                DIFERENCIA_TIMEZONES_LOCAL = TimeZoneInfo.Local.GetUtcOffset(DateTime.UtcNow).TotalHours
+                                Dim DIFERENCIA_TIMEZONES_PARA_AGREGAR_A_TIEMPOS As String = CDbl(DIFERENCIA_TIMEZONES_LOCAL) - CDbl(TimeZone)
+                                DIFERENCIA_TIMEZONES_LOCAL = CDbl(TimeZone) - CDbl(DIFERENCIA_TIMEZONES_LOCAL)
                                 If ContadorTiemposX = 0 Then
                                     TiempoInicio = TiempoInicio.AddHours(DIFERENCIA_TIMEZONES_LOCAL) 'Agrega información de zona horaria dependiendo el "start"
                                 End If
@@ -485,6 +495,7 @@ Partial Public Class Inicio
                                     ' ReadOuterXml moves the reader past the whole programme
                                     ' element, so its title and desc are read from this copy.
                                     PROGRAMA_ACTUAL_x = XML_Reader.ReadOuterXml.ToString
+                                    Nodo_Ya_Leido = True
                                     Titulo_x = LeerValor_ArbolitoXML(PROGRAMA_ACTUAL_x, "title")
                                     Descripcion_x = LeerValor_ArbolitoXML(PROGRAMA_ACTUAL_x, "desc")
 
@@ -517,7 +528,7 @@ Partial Public Class Inicio
                     End If
                 End While
 
-                toolstrip3.Visible = False
+                CambiarVisibilidadObjeto_THREADSAFE(toolstrip3, False)
                 reproductor_esta_cargando = False
                 XML_Reader.Close()
                 If String.IsNullOrEmpty(EPG_Parseado_x) Then
@@ -526,7 +537,10 @@ Partial Public Class Inicio
                 Else
                     Msgbox_Custom_ThreadSafe("Visor EPG (" & NOMBRE_CANAL_x & ")", EPG_Parseado_x & vbNewLine, Me)
                 End If
-
+            Else
+                ' A guide that could not be downloaded ends the task as well.
+                CambiarVisibilidadObjeto_THREADSAFE(toolstrip3, False)
+                reproductor_esta_cargando = False
             End If
         End If
     End Sub

@@ -494,8 +494,9 @@ Partial Public Class Inicio
                 Directory.CreateDirectory("Listas")
                 toolstrip3.Visible = False
                 VisorListasPublico.Controls.Clear()
-                ' "Ir al comienzo" does not overwrite the remembered last list name.
-                If sender.text = "Ir al comienzo" = False Then
+                ' A list opened from an item named "Ir al comienzo" does not overwrite the
+                ' remembered last list name.
+                If ultimo_item_lista_clickeado.text = "Ir al comienzo" = False Then
                     ultima_lista_clickeada_nombre = Nombre_Lista_GoBack
                 End If
                 BW_CargarCodigo_Lista.RunWorkerAsync(Nombre_Lista)

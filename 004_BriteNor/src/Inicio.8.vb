@@ -351,11 +351,12 @@ Partial Public Class Inicio
             .StartInfo.Arguments = Argumentos
             Try
                 .Start()
+                ' The output is read before waiting, so a child that fills the pipe cannot block.
+                Output = .StandardOutput.ReadToEnd
                 .WaitForExit()
                 If OBTENER_SOLO_EXIT_CODE = True Then
                     Output = .ExitCode
                 Else
-                    Output = .StandardOutput.ReadToEnd
                     Output &= .StandardError.ReadToEnd
                 End If
             Catch
@@ -366,6 +367,7 @@ Partial Public Class Inicio
                 End Try
             End Try
         End With
+        Process_Del_Output.Dispose()
         Return Output
     End Function
     Private Function ReplaceFirst(text As String, search As String, replace As String) As String
@@ -497,13 +499,17 @@ Partial Public Class Inicio
             Application.DoEvents()
         Loop
         Cookies = TaskRespuesta.Result.Headers.Get("Set-Cookie")
+        TaskRespuesta.Result.Close()
         Return Cookies
     End Function
 
     Function DescomprimirArchivoZIP(Ruta_ZIP As String, Carpeta_Salida As String)
+        Dim Carpeta_Completa As String = Path.GetFullPath(Carpeta_Salida).TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
         Using archive As ZipArchive = ZipFile.OpenRead(Ruta_ZIP)
             For Each entry As ZipArchiveEntry In archive.Entries
-                Dim destinationPath As String = Path.Combine(Carpeta_Salida, entry.FullName)
+                Dim destinationPath As String = Path.GetFullPath(Path.Combine(Carpeta_Salida, entry.FullName))
+                ' An entry whose name leads outside Carpeta_Salida is skipped.
+                If Not destinationPath.StartsWith(Carpeta_Completa) Then Continue For
 
                 Dim Carpetita As String = Path.GetDirectoryName(destinationPath)
                 If Not Directory.Exists(Carpetita) Then

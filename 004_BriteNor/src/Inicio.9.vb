@@ -139,7 +139,7 @@ Partial Public Class Inicio
         Dim result1 = Invoke(Function() SaveFileDialog1.ShowDialog(Me))
         If result1 = DialogResult.OK Then
             ruta_guardado_actual = SaveFileDialog1.FileName
-            ruta_guardado_actual = IO.Path.Combine(IO.Path.GetDirectoryName(ruta_guardado_actual), IO.Path.GetFileName(ruta_guardado_actual).Replace(".", ""))
+            ruta_guardado_actual = IO.Path.Combine(IO.Path.GetDirectoryName(ruta_guardado_actual), IO.Path.GetFileNameWithoutExtension(ruta_guardado_actual))
         Else
             reproductor_esta_cargando = False
             toolstrip3.Visible = False
@@ -373,10 +373,10 @@ Partial Public Class Inicio
 
         If IO.File.Exists(Livestreamer.StartInfo.FileName) Then
             Livestreamer.Start()
+            Dim Data_Leida As String = Livestreamer.StandardOutput.ReadToEnd()
             Livestreamer.WaitForExit()
 
             Dim Opciones_Disponibles = ""
-            Dim Data_Leida As String = Livestreamer.StandardOutput.ReadToEnd()
 
             If Data_Leida.Contains("Available streams:") Then ' Significa lista de opciones incluír app
                 Data_Leida = Data_Leida.Remove(0, Data_Leida.IndexOf("Available streams:") + 19)

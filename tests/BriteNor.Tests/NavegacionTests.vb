@@ -96,8 +96,12 @@ Public Class NavegacionTests
     ''' "channel title start stop", start and stop in minutes from now.
     ''' </summary>
     Function Guia(ParamArray programas As String()) As String
-        Dim desfase = TimeZoneInfo.Local.GetUtcOffset(Ahora)
-        Dim hora = Function(minutos As String) Ahora.AddMinutes(minutos).ToString("yyyyMMddHHmm") & "00 " & If(desfase < TimeSpan.Zero, "-", "+") & desfase.ToString("hhmm")
+        Return GuiaEnZona(TimeZoneInfo.Local.GetUtcOffset(Ahora), programas)
+    End Function
+
+    ''' <summary>A guide whose times are written in the zone of the given offset.</summary>
+    Function GuiaEnZona(desfase As TimeSpan, ParamArray programas As String()) As String
+        Dim hora = Function(minutos As String) (Ahora.AddMinutes(minutos) - TimeZoneInfo.Local.GetUtcOffset(Ahora) + desfase).ToString("yyyyMMddHHmm") & "00 " & If(desfase < TimeSpan.Zero, "-", "+") & desfase.ToString("hhmm")
         Dim xml = "<?xml version=""1.0"" encoding=""UTF-8""?>" & vbLf & "<tv>" & vbLf & "<channel id=""uno.tv""><display-name>Canal Uno</display-name></channel>" & vbLf
         For Each p In programas.Select(Function(t) t.Split(" "c))
             xml &= "<programme start=""" & hora(p(2)) & """ stop=""" & hora(p(3)) & """ channel=""" & p(0) & """><title>" & p(1) & "</title><desc>Sobre " & p(1) & "</desc></programme>" & vbLf
@@ -396,6 +400,14 @@ Public Class NavegacionTests
         Assert.Equal("Visor EPG (uno.tv): " & vbCrLf & "Ahora: " & Franja(-30, 30) & vbCrLf & "Noticiero" & vbCrLf & "Sobre Noticiero" & vbCrLf & vbCrLf &
                      "Despues: " & Franja(30, 60) & vbCrLf & "Futbol" & vbCrLf & "Sobre Futbol" & vbCrLf & vbCrLf, Epg(ventana, "Uno"))
         Assert.Equal("Visor EPG (dos.tv): Sin datos disponibles.", Epg(ventana, "Dos"))
+        Dim esperada = "Visor EPG (uno.tv): " & vbCrLf & "Ahora: " & Franja(-30, 30) & vbCrLf & "Noticiero" & vbCrLf & "Sobre Noticiero" & vbCrLf & vbCrLf &
+                       "Despues: " & Franja(30, 90) & vbCrLf & "Futbol" & vbCrLf & "Sobre Futbol" & vbCrLf & vbCrLf
+        ' Times written in another zone, one with half hours, are shown in local time.
+        Programa.Escribir(carpeta, "guia.xml", GuiaEnZona(New TimeSpan(5, 30, 0), "uno.tv Noticiero -30 30", "uno.tv Futbol 30 90"))
+        Assert.Equal(esperada, Epg(ventana, "Uno"))
+        ' Programmes written one right after the other, with no line between them.
+        Programa.Escribir(carpeta, "guia.xml", Guia("uno.tv Noticiero -30 30", "uno.tv Futbol 30 90").Replace(vbLf, ""))
+        Assert.Equal(esperada, Epg(ventana, "Uno"))
         ventana.Close()
     End Sub
 

@@ -66,6 +66,8 @@ Public Class PluginsTests
     <Fact>
     Public Sub UnPluginSinNombre_SeListaOcultoSoloSiSeMuestranLosOcultos_YCadaNombreSeGuardaHastaQueCambiaSuArchivo()
         Dim carpeta = CarpetaConPlugins()
+        ' A damaged plugin: the runner fails on it and prints no name.
+        Programa.Escribir(carpeta, "Plugins/PELLAREL_PLUGIN_ROTO.dll", "")
         Dim ventana = Programa.Arrancar(carpeta)
         AbrirPlugins(ventana)
         Assert.Equal({"Lista de prueba", "Tienda"}, Ordenados(Programa.Items(ventana)))
@@ -73,11 +75,11 @@ Public Class PluginsTests
         ventana.Escribir_Settings("Archivos/Opciones.PELLAREL", "MOSTRAR_PLUGINS_OCULTOS", "Habilitado")
         File.WriteAllText(Path.Combine(carpeta, "Plugins/PRUEBA/PLUGIN_NAME.txt"), "Nombre guardado")
         AbrirPlugins(ventana)
-        Assert.Equal({"Nombre guardado", "Tienda", "UPDATER (OCULTO)"}, Ordenados(Programa.Items(ventana)))
+        Assert.Equal({"Nombre guardado", "ROTO (OCULTO)", "Tienda", "UPDATER (OCULTO)"}, Ordenados(Programa.Items(ventana)))
 
         File.SetLastWriteTimeUtc(Path.Combine(carpeta, "Plugins/PRUEBA/Plugin.exe"), Date.UtcNow.AddDays(-1))
         AbrirPlugins(ventana)
-        Assert.Equal({"Lista de prueba", "Tienda", "UPDATER (OCULTO)"}, Ordenados(Programa.Items(ventana)))
+        Assert.Equal({"Lista de prueba", "ROTO (OCULTO)", "Tienda", "UPDATER (OCULTO)"}, Ordenados(Programa.Items(ventana)))
     End Sub
 
     <Fact>

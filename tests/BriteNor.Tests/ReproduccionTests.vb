@@ -104,6 +104,17 @@ Public Class ReproduccionTests
     End Sub
 
     <Fact>
+    Public Sub LaComprobacionDeUnPrograma_NoSeTrabaCuandoEsteEscribeMasDeLoQueCabeEnLaTuberia()
+        Dim ventana = Programa.Arrancar(Programa.CarpetaInstalada())
+
+        Dim salida = Task.Run(Function() ventana.ObtenerOutputProceso_INSTANT("seq", "100000", True))
+
+        Assert.True(salida.Wait(30000))
+        Assert.Equal("0", salida.Result)
+        ventana.Close()
+    End Sub
+
+    <Fact>
     Public Sub LasCalidades_SeEligenEntreLasQueListanYouTubeDLYStreamlink()
         Dim ventana = Medios.Arrancar(Medios.Carpeta())
         Medios.Item(ventana, "Canal", Medios.Url("live/master.m3u8"))

@@ -45,6 +45,19 @@ Public Class ActualizadorTests
     End Sub
 
     <Fact>
+    Public Sub ConUnZipDañado_LoConservaParaOtroIntento_YArrancaBriteNor()
+        Directory.CreateDirectory(Path.Combine(Carpeta, "Archivos/Updater"))
+        Dim zip = Path.Combine(Carpeta, "Archivos/Updater/MAIN_PELLAREL_UPDATE.zip")
+        File.WriteAllText(zip, "no es un zip")
+        File.WriteAllText(Path.Combine(Carpeta, "BriteNor.exe"), "#!/bin/sh" & vbLf & "touch arrancado" & vbLf)
+        Process.Start("chmod", "+x '" & Path.Combine(Carpeta, "BriteNor.exe") & "'").WaitForExit()
+
+        Assert.Equal(0, Arrancar())
+
+        Assert.True(File.Exists(zip))
+    End Sub
+
+    <Fact>
     Public Sub SinElZip_NoCambiaNada_YTermina()
         Directory.CreateDirectory(Carpeta)
         File.WriteAllText(Path.Combine(Carpeta, "BriteNor.exe"), "#!/bin/sh" & vbLf & "touch arrancado" & vbLf)
