@@ -330,7 +330,8 @@ Public Class NavegacionTests
 
     <Fact>
     Public Sub ElBotonEpg_DeUnaListaConUrlTvg_MuestraAhoraDespuesYMasTarde()
-        Dim web = Servidor(New Dictionary(Of String, Byte()) From {{"/guia.xml", Texto(Guia("uno.tv Anterior -90 -30", "uno.tv Noticiero -30 30", "uno.tv Futbol 30 90", "uno.tv Cine 90 150", "uno.tv Tarde 150 210"))}})
+        Dim respuestas As New Dictionary(Of String, Byte()) From {{"/guia.xml", Texto(Guia("uno.tv Anterior -90 -30", "uno.tv Noticiero -30 30", "uno.tv Futbol 30 90", "uno.tv Cine 90 150", "uno.tv Tarde 150 210"))}}
+        Dim web = Servidor(respuestas)
         Dim carpeta = Programa.CarpetaInstalada()
         Programa.Escribir(carpeta, "Listas/tv.m3u", "#EXTM3U url-tvg=""" & web & "/guia.xml""" & vbLf & "#EXTINF:-1 tvg-name=""Canal Uno"",Uno" & vbLf & "http://127.0.0.1:9/1" & vbLf)
         Dim ventana = Programa.Arrancar(carpeta)
@@ -342,6 +343,11 @@ Public Class NavegacionTests
                      "Despues: " & Franja(30, 90) & vbCrLf & "Futbol" & vbCrLf & "Sobre Futbol" & vbCrLf & vbCrLf &
                      "Mas tarde: " & Franja(90, 150) & vbCrLf & "Cine" & vbCrLf & "Sobre Cine" & vbCrLf & vbCrLf, vista)
         Assert.Equal("PELLAREL_LIST_BROWSE://Listas/tv.m3u=" & web & "/guia.xml[PELLAREL_EPG_UPDATE_DATE=" & Date.Now.ToString("yyyyMMdd") & "]", Leer(carpeta, "Archivos/EPG_Config.PELLAREL").Trim())
+        ' Stamped today, the guide is read from its copy and not asked for again.
+        SyncLock respuestas
+            respuestas.Clear()
+        End SyncLock
+        Assert.Equal(vista, Epg(ventana, "Uno"))
         ventana.Close()
     End Sub
 
