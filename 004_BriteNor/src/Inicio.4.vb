@@ -260,9 +260,9 @@ Partial Public Class Inicio
         If File.Exists("Archivos/Anclaje.PELLAREL") Then
             contenido_archivo_anclaje = File.ReadAllText("Archivos/Anclaje.PELLAREL", System.Text.Encoding.UTF8)
         End If
-        ' If the name already exists, the content is left as is but still written back and the bar
-        ' refreshed.
-        If contenido_archivo_anclaje.Contains(Nombre & "[PELLAREL_SEPARADOR_URL_ANCLAJE]") = False Then
+        ' If a line already starts with the name, the content is left as is but still written back
+        ' and the bar refreshed.
+        If (vbLf & contenido_archivo_anclaje).Contains(vbLf & Nombre & "[PELLAREL_SEPARADOR_URL_ANCLAJE]") = False Then
             contenido_archivo_anclaje = contenido_archivo_anclaje & vbNewLine & Nombre & "[PELLAREL_SEPARADOR_URL_ANCLAJE]" & URl & vbNewLine
             ' Removes blank or whitespace-only lines, including the leading newline added when the
             ' file was empty.
