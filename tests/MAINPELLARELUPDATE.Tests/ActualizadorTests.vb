@@ -45,10 +45,11 @@ Public Class ActualizadorTests
     End Sub
 
     <Fact>
-    Public Sub ConUnZipDañado_LoConservaParaOtroIntento_YArrancaBriteNor()
+    Public Sub ConUnZipDañado_LoConservaParaOtroIntento()
         Directory.CreateDirectory(Path.Combine(Carpeta, "Archivos/Updater"))
         Dim zip = Path.Combine(Carpeta, "Archivos/Updater/MAIN_PELLAREL_UPDATE.zip")
         File.WriteAllText(zip, "no es un zip")
+        ' BriteNor is started again all the same, so the test leaves one to start.
         File.WriteAllText(Path.Combine(Carpeta, "BriteNor.exe"), "#!/bin/sh" & vbLf & "touch arrancado" & vbLf)
         Process.Start("chmod", "+x '" & Path.Combine(Carpeta, "BriteNor.exe") & "'").WaitForExit()
 
