@@ -5,7 +5,7 @@ Public Class Form1
     'DESCRIPCIÓN: Este programa actualiza el ejecutable principal de BriteNor
     'NOTAS:  El archivo llamado "MAIN_PELLAREL_UPDATE.zip" debe estar siempre dentro de una carpeta llamada \\Archivos\Updater
 
-    Dim umaka As New Process
+    Dim ProcesoEjecutado As New Process
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
@@ -21,13 +21,13 @@ Public Class Form1
             ' before its files are overwritten.
             Finalizar_EXE_Especifico(name_PELLAREL, True) 'Finaliza cualquier EXE que coincida con el nombre especificado
             'ESTE SCRIPT ESTA DESTINO PARA SOBREESCRIBIR LOS ARCHIVOS QUE SE ENCUENTRAN DENTRO DE LA CARPETA,
-            Dim CARPETA As String = """" + Directory.GetCurrentDirectory() + "/Archivos/Updater/MAIN_PELLAREL_UPDATE.zip" + """"
+            Dim ARCHIVO_ZIP As String = """" + Directory.GetCurrentDirectory() + "/Archivos/Updater/MAIN_PELLAREL_UPDATE.zip" + """"
             Dim DESTINO As String = """" + Directory.GetCurrentDirectory() + """"
             ' -y answers every overwrite prompt, since the hidden window has no one to answer it;
             ' -o takes the path with no space after it.
-            EjecutarYEsperar("Archivos/7zip/7za.exe", "-y x " + CARPETA + " -o" + DESTINO)
+            EjecutarYEsperar("Archivos/7zip/7za.exe", "-y x " + ARCHIVO_ZIP + " -o" + DESTINO)
             'ELIMINAR UPDATER ZIPPEADO DESPUES DE HACER SU TRABAJO; si 7za falla se conserva para otro intento
-            If umaka.ExitCode = 0 Then File.Delete("Archivos/Updater/MAIN_PELLAREL_UPDATE.zip")
+            If ProcesoEjecutado.ExitCode = 0 Then File.Delete("Archivos/Updater/MAIN_PELLAREL_UPDATE.zip")
             'VOLVER A ABRIR MAIN_PELLAREL CUANDO EL UPDATER TERMINE
             Process.Start("BriteNor.exe")
         End If
@@ -53,7 +53,6 @@ Public Class Form1
 
     Public Function Finalizar_Todos_Los_EXE(ByVal ruta As String)
         Dim FOLDERS As New DirectoryInfo(ruta)
-        Dim pos As Integer = ruta.LastIndexOf("\")
         If FOLDERS.Exists Then
             For Each file As System.IO.FileInfo In FOLDERS.GetFiles("*", SearchOption.AllDirectories).Where(Function(files)
                                                                                                                  Return files.Extension.ToLower = ".exe"
@@ -75,11 +74,11 @@ Public Class Form1
     End Function
 
     Public Function EjecutarYEsperar(ByVal Ruta As String, ByVal Argumentos As String)
-        umaka.StartInfo.FileName = Ruta 'Archivo que intentaremos lanzar
-        umaka.StartInfo.Arguments = Argumentos 'Argumentos que le pasamos al archivo
-        umaka.StartInfo.WindowStyle = ProcessWindowStyle.Hidden 'Le ocultamos la ventana al proceso
-        umaka.Start() 'Iniciamos el proceso
-        umaka.WaitForExit() 'esperamos a que termine el proceso
+        ProcesoEjecutado.StartInfo.FileName = Ruta 'Archivo que intentaremos lanzar
+        ProcesoEjecutado.StartInfo.Arguments = Argumentos 'Argumentos que le pasamos al archivo
+        ProcesoEjecutado.StartInfo.WindowStyle = ProcessWindowStyle.Hidden 'Le ocultamos la ventana al proceso
+        ProcesoEjecutado.Start() 'Iniciamos el proceso
+        ProcesoEjecutado.WaitForExit() 'esperamos a que termine el proceso
     End Function
 
 
