@@ -11,12 +11,12 @@ namespace PELLAREL_PLUGIN_STORE
 
     public class PELLAREL_Plugin
     {
-        //'''RECUERDA EL PLUGIN DEBE DE TENER LAS FIRMAS SIGUIENTES
-        //'''PELLAREL_PLUGIN (ES LA CLASE Y EL NOMBRE DEL PLUGIN)
-        //'''NOMBRE(string) : NOMBRE
-        //'''ASYNC(bool) : ASYNC
-        //'''ESTADO (string oque haga el plugin) ejemplo lo es... Cargando, actualizando, empacando, etc
-        //'''IMPORTANTE EL CÓDIGO DEL PLUGIN DEBE DE SER UNA CLASE PUBLICA
+        // RECUERDA EL PLUGIN DEBE DE TENER LAS FIRMAS SIGUIENTES
+        // PELLAREL_PLUGIN (ES LA CLASE Y EL NOMBRE DEL PLUGIN)
+        // NOMBRE(string) : NOMBRE
+        // ASYNC(bool) : ASYNC
+        // ESTADO (string oque haga el plugin) ejemplo lo es... Cargando, actualizando, empacando, etc
+        // IMPORTANTE EL CÓDIGO DEL PLUGIN DEBE DE SER UNA CLASE PUBLICA
         private string URL_TRABAJO_PLUGIN;
         public string NOMBRE;
         public object ASYNC;
@@ -178,7 +178,7 @@ namespace PELLAREL_PLUGIN_STORE
             }
 
             // Verify variable is valid
-            if (Microsoft.VisualBasic.Information.IsNothing((object)firstCharIndex) == false)
+            if (Microsoft.VisualBasic.Information.IsNothing(firstCharIndex) == false)
             {
                 // Intersect yields distinct characters in the order they first appear in name, so
                 // First() is the earliest invalid character. For "ab|c" it gives '|' and IndexOf
@@ -193,7 +193,7 @@ namespace PELLAREL_PLUGIN_STORE
                 }
                 else
                 {
-                    // 'if we didn't find the problem in the filename, continue with the directory path
+                    // If we didn't find the problem in the filename, continue with the directory path
                     f = path.Intersect(Path.GetInvalidPathChars());
                     if (f.Any())
                     {
