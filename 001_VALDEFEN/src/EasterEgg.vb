@@ -90,7 +90,7 @@ Public Class EasterEgg
         Next
     End Sub
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub EasterEgg_Load(sender As Object, e As EventArgs) Handles Me.Load
 
 
         'CARGAR ORIGINALES CONTROLES
@@ -99,10 +99,10 @@ Public Class EasterEgg
 
         ' One cube cell is a fifteenth of the client height so that 15 rows fit. At a height of
         ' 600 each cell is 40 px, a cube is 38 px, and the 1 px gaps fill the rest.
-        Dim lafoto = Me.ClientRectangle.Height / 15
+        Dim tamaño_celda = Me.ClientRectangle.Height / 15
 
-        xcopy.Height = lafoto - 2
-        xcopy.Width = lafoto - 2
+        xcopy.Height = tamaño_celda - 2
+        xcopy.Width = tamaño_celda - 2
         ' Seven cubes plus seven gaps are centred, and the bottom row sits 8 px above the bottom
         ' edge.
         xcopy.Location = New Point((Me.ClientRectangle.Width - (xcopy.Width * 7 + 7)) / 2, (Me.ClientRectangle.Height) - xcopy.Height - 8)
@@ -117,8 +117,8 @@ Public Class EasterEgg
         ' cubes tall.
         Botonera_Dificultad.Size = New Point(base_cubos.ClientRectangle.Width - (xcopy.ClientRectangle.Width * 5), xcopy.ClientRectangle.Height * 5)
         Botonera_Acciones.Size = New Point(base_cubos.ClientRectangle.Width - (xcopy.ClientRectangle.Width * 5), xcopy.ClientRectangle.Height * 5)
-        Botonera_Dificultad.Location = New Point(base_cubos.Location.X - Botonera_Dificultad.Width - lafoto, base_cubos.Location.Y + base_cubos.Height - Botonera_Dificultad.Height)
-        Botonera_Acciones.Location = New Point(base_cubos.Location.X + (xcopy.Width * 7) + 8 + lafoto, base_cubos.Location.Y + base_cubos.Height - Botonera_Acciones.Height)
+        Botonera_Dificultad.Location = New Point(base_cubos.Location.X - Botonera_Dificultad.Width - tamaño_celda, base_cubos.Location.Y + base_cubos.Height - Botonera_Dificultad.Height)
+        Botonera_Acciones.Location = New Point(base_cubos.Location.X + (xcopy.Width * 7) + 8 + tamaño_celda, base_cubos.Location.Y + base_cubos.Height - Botonera_Acciones.Height)
 
 
         ' Square, with each side half the gap between the notification display and the difficulty
@@ -147,14 +147,13 @@ Public Class EasterEgg
 
         display_notificaciones.Size = New Point(base_cubos.ClientRectangle.Width - (xcopy.ClientRectangle.Width), xcopy.ClientRectangle.Height * 3)
 
-        ' This is xcopy itself, not a copy. It becomes cube Panel1, the seed Timer1 builds from,
-        ' and it still serves as the size and colour template.
-        Dim lasegundafoto = xcopy
-        lasegundafoto.Name = "Panel1"
-        Me.Controls.Add(lasegundafoto)
+        ' xcopy itself becomes cube Panel1, the seed Timer1 builds from, and it still serves as
+        ' the size and colour template.
+        xcopy.Name = "Panel1"
+        Me.Controls.Add(xcopy)
         ' Timer1 finds each row's first cube six places back in Controls, so Panel1 must follow
         ' base_cubos there. .NET's Add moves a control already held to the end; Mono's does not.
-        lasegundafoto.SendToBack()
+        xcopy.SendToBack()
 
         Timer1.Start()
         Timer3.Start()
@@ -205,7 +204,7 @@ Public Class EasterEgg
             For i As Integer = 0 To Me.Controls.Count - 1 Step 1
                 If Me.Controls(i).Name = "Panel" & current Then
                     Me.Controls(i).BackColor = Color.Red
-                    If (cubosrestantes = 0) = False Then
+                    If cubosrestantes <> 0 Then
                         ' Lit cubes are found by their position in Controls, not by name, so cubes
                         ' must sit in Controls in numbering order. With cubosrestantes 2 this
                         ' lights indexes i to i+2, with 1 it lights i and i+1, and with 0 only i.
@@ -245,7 +244,7 @@ Public Class EasterEgg
             For i As Integer = 0 To Me.Controls.Count - 1 Step 1
                 If Me.Controls(i).Name = "Panel" & current Then
                     Me.Controls(i).BackColor = Color.Red
-                    If (cubosrestantes = 0) = False Then
+                    If cubosrestantes <> 0 Then
                         Me.Controls(i + cubosrestantes - 1).BackColor = Color.Red
                         Me.Controls(i + cubosrestantes).BackColor = Color.Red
                     End If
@@ -454,7 +453,7 @@ Public Class EasterEgg
         End If
     End Sub
 
-    Private Sub picturebox10_Click(sender As Object, e As EventArgs) Handles PictureBox10.Click
+    Private Sub PictureBox10_Click(sender As Object, e As EventArgs) Handles PictureBox10.Click
         resetear()
         Label3.Text = "Reseteo exitoso"
 
@@ -485,7 +484,7 @@ Public Class EasterEgg
         End If
     End Sub
 
-    Private Sub picturebox11_MouseDown(sender As Object, e As MouseEventArgs) Handles PictureBox11.MouseDown
+    Private Sub PictureBox11_MouseDown(sender As Object, e As MouseEventArgs) Handles PictureBox11.MouseDown
         ' Only the left button stops the run.
         If e.Button = MouseButtons.Left Then
             detener()
@@ -494,7 +493,7 @@ Public Class EasterEgg
         End If
     End Sub
 
-    Private Sub Form1_KeyUp(sender As Object, e As KeyEventArgs) Handles Me.KeyUp
+    Private Sub EasterEgg_KeyUp(sender As Object, e As KeyEventArgs) Handles Me.KeyUp
         If e.KeyCode = TECLA_ACCION_ACTUAL_CODIGO Then
             TECLA_ACCION_DISPONIBLE = True
         Else
@@ -502,7 +501,7 @@ Public Class EasterEgg
         End If
     End Sub
 
-    Private Sub Form1_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub EasterEgg_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         ' Key repeat raises KeyDown again while a key is held. The flag is cleared only on KeyUp
         ' of the same key, so one press makes one stop.
         If TECLA_ACCION_DISPONIBLE = True Then
