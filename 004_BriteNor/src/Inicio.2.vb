@@ -93,8 +93,8 @@ Partial Public Class Inicio
         CenterToScreen()
         Dim Custom_Color_Setting_key As String = Leer_Settings("Archivos/Opciones.PELLAREL", "PELLAREL_GENERIC_ICONS_COLOR")
         MANEJAR_COLOR_ICONOS_GENERICOS_BYSETTINGS(Custom_Color_Setting_key)
-        Dim SEARCH_WINDOWSTATE = Leer_Settings("Archivos/Opciones.PELLAREL", "PELLAREL_ESTADO_INICIAL")
-        If SEARCH_WINDOWSTATE = "Maximizado" Then
+        Dim ESTADO_INICIAL_VENTANA = Leer_Settings("Archivos/Opciones.PELLAREL", "PELLAREL_ESTADO_INICIAL")
+        If ESTADO_INICIAL_VENTANA = "Maximizado" Then
             WindowState = FormWindowState.Maximized
         End If
         If Averiguar_Permisos_Escritura() = False Then
@@ -110,8 +110,8 @@ Partial Public Class Inicio
                 EVITAR_DIALOGO_CONFIRMACION_DESCARGA_COMPONENTES_EXTERNOS = True
                 ' Writes a fixed past value as the last update check.
                 Escribir_Settings("Archivos/Opciones.PELLAREL", "AUTO_UPDATES_LASTCHECK", "01/01/1980")
-                Dim VERSION_LOCALX As String = File.ReadAllText("Archivos/Updater/BriteNor", System.Text.Encoding.UTF8)
-                If Not String.IsNullOrEmpty(VERSION_LOCALX) Then MostrarAvisoBarraNotificaciones("Aviso", "Compilacion actualizada a la version " & VERSION_LOCALX, ToolTipIcon.Info, 3000)
+                Dim VERSION_LOCAL As String = File.ReadAllText("Archivos/Updater/BriteNor", System.Text.Encoding.UTF8)
+                If Not String.IsNullOrEmpty(VERSION_LOCAL) Then MostrarAvisoBarraNotificaciones("Aviso", "Compilacion actualizada a la version " & VERSION_LOCAL, ToolTipIcon.Info, 3000)
             End If
             ' Each helper is stopped, deleted and rewritten from resources, so the copy on disk
             ' always matches the embedded one.
@@ -256,12 +256,12 @@ Partial Public Class Inicio
     ''' </summary>
     Public Function Precargar_Streamlink()
         '// Esto a veces demora un poco, si la pc es lenta, se nota.
-        Dim TIGRA As New Process
-        TIGRA.StartInfo.FileName = "Archivos/Python/Python.exe"
-        TIGRA.StartInfo.Arguments = url_trabajo_app & "/Archivos/Streamlink/Streamlink.py http://example.com"
-        TIGRA.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
-        TIGRA.StartInfo.CreateNoWindow = True
-        TIGRA.Start()
+        Dim Proceso_Streamlink As New Process
+        Proceso_Streamlink.StartInfo.FileName = "Archivos/Python/Python.exe"
+        Proceso_Streamlink.StartInfo.Arguments = url_trabajo_app & "/Archivos/Streamlink/Streamlink.py http://example.com"
+        Proceso_Streamlink.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
+        Proceso_Streamlink.StartInfo.CreateNoWindow = True
+        Proceso_Streamlink.Start()
     End Function
     ''' <summary>
     ''' Empty or Nothing leaves the color unchanged. The number follows "PELLAREL_CUSTOM_COLOR_", e.g.
@@ -272,8 +272,8 @@ Partial Public Class Inicio
         If Not String.IsNullOrEmpty(Color_Setting) Then
             If Color_Setting = "Original" Then COLOR_ICONOS_GENERICOS = Color.FromArgb(-786310)
             If Color_Setting.StartsWith("PELLAREL_CUSTOM_COLOR_") Then
-                Dim valor_push As String = Color_Setting.Remove(0, Color_Setting.IndexOf("PELLAREL_CUSTOM_COLOR_") + "PELLAREL_CUSTOM_COLOR_".Length)
-                COLOR_ICONOS_GENERICOS = Color.FromArgb(valor_push)
+                Dim valor_argb As String = Color_Setting.Remove(0, Color_Setting.IndexOf("PELLAREL_CUSTOM_COLOR_") + "PELLAREL_CUSTOM_COLOR_".Length)
+                COLOR_ICONOS_GENERICOS = Color.FromArgb(valor_argb)
             End If
         End If
     End Function
@@ -286,12 +286,12 @@ Partial Public Class Inicio
         '// a la consola y termina todos los procesos (Tanto el Streamlink.py como el PasarelaHTTP.py) y los puede cerrar antes y 
         '// de forma limpia.
         If Not String.IsNullOrEmpty(PID) Then
-            Dim tigre_cerrable As New Process
-            tigre_cerrable.StartInfo.FileName = "Archivos/PELLAREL_CONSOLE_KILLER.exe"
-            tigre_cerrable.StartInfo.Arguments = "-PID=" & PID
-            tigre_cerrable.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
-            tigre_cerrable.StartInfo.CreateNoWindow = True
-            tigre_cerrable.Start()
+            Dim Proceso_Killer As New Process
+            Proceso_Killer.StartInfo.FileName = "Archivos/PELLAREL_CONSOLE_KILLER.exe"
+            Proceso_Killer.StartInfo.Arguments = "-PID=" & PID
+            Proceso_Killer.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
+            Proceso_Killer.StartInfo.CreateNoWindow = True
+            Proceso_Killer.Start()
         End If
     End Function
     ''' <summary>
@@ -303,18 +303,18 @@ Partial Public Class Inicio
     Public Function ObtenerPID_PLAYERMASTER(PID__ESCLAVO As String) As String
         If Lista_Procesos_Reproduccion.Count > 0 Then
             For Each Seek As String In Lista_Procesos_Reproduccion
-                Dim Buscador_Esclavo As String = Seek.Remove(Seek.IndexOf(":"))
+                Dim PID_Reproductor As String = Seek.Remove(Seek.IndexOf(":"))
                 Dim This_Process_Has_Exited As Boolean = True
-                This_Process_Has_Exited = Process.GetProcessById(Buscador_Esclavo).HasExited
+                This_Process_Has_Exited = Process.GetProcessById(PID_Reproductor).HasExited
                 If This_Process_Has_Exited = False Then
-                    Dim PROCESS_PID_X As String = Seek.Remove(0, Seek.IndexOf(":") + 1)
-                    If PROCESS_PID_X.Contains(",") Then
-                        Dim Particionar = PROCESS_PID_X.Split(New String() {","}, StringSplitOptions.None)
+                    Dim PIDS_Esclavos As String = Seek.Remove(0, Seek.IndexOf(":") + 1)
+                    If PIDS_Esclavos.Contains(",") Then
+                        Dim Particionar = PIDS_Esclavos.Split(New String() {","}, StringSplitOptions.None)
                         For Each PID__ In Particionar
-                            If PID__ = PID__ESCLAVO Then Return Buscador_Esclavo
+                            If PID__ = PID__ESCLAVO Then Return PID_Reproductor
                         Next
                     Else
-                        If PROCESS_PID_X = PID__ESCLAVO Then Return Buscador_Esclavo
+                        If PIDS_Esclavos = PID__ESCLAVO Then Return PID_Reproductor
                     End If
                 End If
             Next
@@ -376,7 +376,7 @@ Partial Public Class Inicio
             Dim Activar_Log_Procesos_Streaming As Boolean = False
             If Activar_Log_Procesos_Streaming Then
                 Directory.CreateDirectory(url_trabajo_app & "/Logs")
-                Dim LOG_DIRECTORY As String = url_trabajo_app & "/Logs/" & sendingProcess.ProcessName & "_" & CType(sendingProcess.Id, String) & ".txt"
+                Dim LOG_DIRECTORY As String = url_trabajo_app & "/Logs/" & sendingProcess.ProcessName & "_" & sendingProcess.Id & ".txt"
                 CREAR_ARCHIVO_SI_NO_EXISTE(LOG_DIRECTORY)
                 Dim writer As New System.IO.StreamWriter(LOG_DIRECTORY, True)
                 writer.WriteLine(OUTPUT_TEXT)
@@ -392,10 +392,10 @@ Partial Public Class Inicio
                     Dim ServerStreaming As String = OUTPUT_TEXT.Remove(0, OUTPUT_TEXT.IndexOf(" "))
                     ServerStreaming = ServerStreaming.Replace(" ", "")
                     Requisador_Livestreamer.Stop()
-                    Dim VLC_PID As String = LanzarReproductor(ultimo_item_lista_clickeado.text, ServerStreaming, False, True, True, True, True)
+                    Dim PID_Reproductor As String = LanzarReproductor(ultimo_item_lista_clickeado.text, ServerStreaming, False, True, True, True, True)
                     ' Entries are "playerPID:helperPID"; ObtenerPID_PLAYERMASTER reads them in
                     ' this shape to find the player when the helper fails later.
-                    Lista_Procesos_Reproduccion.Add(VLC_PID & ":" & sendingProcess.Id)
+                    Lista_Procesos_Reproduccion.Add(PID_Reproductor & ":" & sendingProcess.Id)
                 End If
                 If OUTPUT_TEXT.Contains("Starting server, access with one of:") Then sendingProcess.StartInfo.Verb = "listo"
                 '// Caso 2) "[Plugin sin soporte]
@@ -446,12 +446,12 @@ Partial Public Class Inicio
                     End If
                     If OUTPUT_TEXT.Contains("as the network address") Then
                         sendingProcess.StartInfo.Verb = "listo"
-                        Dim Un4C17Test As String = OUTPUT_TEXT.Remove(0, OUTPUT_TEXT.IndexOf("http://"))
-                        Un4C17Test = Un4C17Test.Remove(Un4C17Test.LastIndexOf("/") + 1)
-                        Un4C17Test = Un4C17Test & SUB_PARAMETER '// En caso de reproduccion con subtitulo
+                        Dim URL_Peerflix As String = OUTPUT_TEXT.Remove(0, OUTPUT_TEXT.IndexOf("http://"))
+                        URL_Peerflix = URL_Peerflix.Remove(URL_Peerflix.LastIndexOf("/") + 1)
+                        URL_Peerflix = URL_Peerflix & SUB_PARAMETER '// En caso de reproduccion con subtitulo
                         Requisador_Livestreamer.Stop()
-                        Dim VLC_PID As String = LanzarReproductor(ultimo_item_lista_clickeado.text, Un4C17Test, False, True, True, True, False)
-                        Lista_Procesos_Reproduccion.Add(VLC_PID & ":" & sendingProcess.Id)
+                        Dim PID_Reproductor As String = LanzarReproductor(ultimo_item_lista_clickeado.text, URL_Peerflix, False, True, True, True, False)
+                        Lista_Procesos_Reproduccion.Add(PID_Reproductor & ":" & sendingProcess.Id)
                         ' With both reads cancelled no more lines come from this process. Dispose
                         ' only frees the Process object; node.exe itself keeps running.
                         sendingProcess.CancelErrorRead()

@@ -3,7 +3,6 @@ Imports System.IO
 Imports System.Net
 Imports System.Text.RegularExpressions
 Imports System.Threading
-Imports BriteNor.ListaVisor.Lista
 
 Partial Public Class Inicio
     Inherits System.Windows.Forms.Form
@@ -35,7 +34,7 @@ Partial Public Class Inicio
         If String.IsNullOrEmpty(sendingProcess.StartInfo.FileName) Then
             Exit Sub
         End If
-        Dim textOutputt As String = outLine.Data
+        Dim OUTPUT_TEXT As String = outLine.Data
         ' StartInfo.Verb serves as a per-process state slot. An empty value means no progress has
         ' been seen yet. "STATE_OK" means the process is already registered in
         ' Lista_Procesos_Reproduccion. "TITLE_OK" means the torrent save title is known. Turning
@@ -44,7 +43,7 @@ Partial Public Class Inicio
             sendingProcess.StartInfo.Verb = ""
         End If
 
-        If String.IsNullOrEmpty(textOutputt) = False Then 'Compruebo primero que la linea no esté vacía
+        If String.IsNullOrEmpty(OUTPUT_TEXT) = False Then 'Compruebo primero que la linea no esté vacía
             ' Logging is a local constant False, so the log block below runs only if this line is
             ' edited.
             Dim Logging As Boolean = False 'Por problemas al sacar información bien no actualizo correctamente la barra de progreso, es debido a que la actualización del output de la consola se debe a varia variables y no son constantes
@@ -54,14 +53,14 @@ Partial Public Class Inicio
                 ' One append-mode log per helper process, for example Logs\python_1234.txt.
                 Dim PELLAREL_OUTPUT_PATH As String = url_trabajo_app & "/Logs/" & sendingProcess.ProcessName & "_" & sendingProcess.Id & ".txt" 'LOG
                 Me.CREAR_ARCHIVO_SI_NO_EXISTE(PELLAREL_OUTPUT_PATH)
-                Dim mensaje As New StreamWriter(PELLAREL_OUTPUT_PATH, True) '' LOG
-                mensaje.WriteLine(textOutputt)
-                mensaje.Close()
+                Dim writer As New StreamWriter(PELLAREL_OUTPUT_PATH, True) '' LOG
+                writer.WriteLine(OUTPUT_TEXT)
+                writer.Close()
             End If
             If sendingProcess.StartInfo.FileName.ToLower.EndsWith("python.exe") And sendingProcess.StartInfo.Arguments.Contains("Streamlink.py") Then 'Si el proceso está usando python y Streamlink.py
-                If textOutputt.Contains("error: This plugin does not support protected videos, try youtube-dl instead") Then
-                    Dim RutaArchivoDescarga As String = Leer_TAG_Item(ultimo_item_lista_clickeado.tag, "URL")
-                    RutaArchivoDescarga = "YTDL_DOWNLOAD://" + RutaArchivoDescarga
+                If OUTPUT_TEXT.Contains("error: This plugin does not support protected videos, try youtube-dl instead") Then
+                    Dim URL_Reintento As String = Leer_TAG_Item(ultimo_item_lista_clickeado.tag, "URL")
+                    URL_Reintento = "YTDL_DOWNLOAD://" + URL_Reintento
 
                     toolstrip3.Visible = False
 
@@ -75,12 +74,12 @@ Partial Public Class Inicio
 
                     reproductor_esta_cargando = False
 
-                    ItemLista_Fake_Click_THREADSAFE(ultimo_item_lista_clickeado.text, RutaArchivoDescarga, New System.Windows.Forms.MouseEventArgs(MouseButtons.Left, 0, 0, 0, 0))
+                    ItemLista_Fake_Click_THREADSAFE(ultimo_item_lista_clickeado.text, URL_Reintento, New System.Windows.Forms.MouseEventArgs(MouseButtons.Left, 0, 0, 0, 0))
                 End If
-                If textOutputt.Contains("Could not open stream") Or textOutputt.Contains("No streams found on this URL") Or textOutputt.Contains("No data returned from stream") Then
-                    If textOutputt.Contains("Attempted to play a variant playlist, use") Then
-                        Dim RutaArchivoDescarga As String = Leer_TAG_Item(ultimo_item_lista_clickeado.tag, "URL")
-                        RutaArchivoDescarga = RutaArchivoDescarga.Replace("hls://", "hlsvariant://")
+                If OUTPUT_TEXT.Contains("Could not open stream") Or OUTPUT_TEXT.Contains("No streams found on this URL") Or OUTPUT_TEXT.Contains("No data returned from stream") Then
+                    If OUTPUT_TEXT.Contains("Attempted to play a variant playlist, use") Then
+                        Dim URL_Reintento As String = Leer_TAG_Item(ultimo_item_lista_clickeado.tag, "URL")
+                        URL_Reintento = URL_Reintento.Replace("hls://", "hlsvariant://")
 
 
                         toolstrip3.Visible = False
@@ -98,7 +97,7 @@ Partial Public Class Inicio
                         ' Clearing FileName makes this handler skip any further lines from the
                         ' killed helper.
                         sendingProcess.StartInfo.FileName = "" 'Para que el requisador del livestreamer lo detecte como listo para relanzarse
-                        ItemLista_Fake_Click_THREADSAFE(ultimo_item_lista_clickeado.text, RutaArchivoDescarga, New System.Windows.Forms.MouseEventArgs(MouseButtons.Left, 0, 0, 0, 0))
+                        ItemLista_Fake_Click_THREADSAFE(ultimo_item_lista_clickeado.text, URL_Reintento, New System.Windows.Forms.MouseEventArgs(MouseButtons.Left, 0, 0, 0, 0))
                     End If
 
                     ' Any of the three stream errors ends both this helper and the process
@@ -107,7 +106,7 @@ Partial Public Class Inicio
                     Process.GetProcessById(PlayerMaster_PID2).Kill()
                     sendingProcess.Kill()
                 End If
-                If textOutputt.Contains("[download]") And textOutputt.Contains("] Written ") Then
+                If OUTPUT_TEXT.Contains("[download]") And OUTPUT_TEXT.Contains("] Written ") Then
                     ' Only the first progress line registers the process, as "PID:", so the list
                     ' gets no duplicates.
                     If sendingProcess.StartInfo.Verb <> "STATE_OK" Then
@@ -116,32 +115,32 @@ Partial Public Class Inicio
                     End If
                     ' The progress text sits between the last "(" and the last " @ ". A line
                     ' ending in "(1m05s @ 1.2 MB/s)" yields "1m05s".
-                    Dim TrimedLine As String = textOutputt.Remove(textOutputt.LastIndexOf(" @ "))
-                    TrimedLine = TrimedLine.Remove(0, TrimedLine.LastIndexOf("(") + 1)
+                    Dim TrimmedLine As String = OUTPUT_TEXT.Remove(OUTPUT_TEXT.LastIndexOf(" @ "))
+                    TrimmedLine = TrimmedLine.Remove(0, TrimmedLine.LastIndexOf("(") + 1)
 
-                    ActualizarItemDescarga(sendingProcess.Id, TrimedLine)
+                    ActualizarItemDescarga(sendingProcess.Id, TrimmedLine)
                 End If
             End If
             If sendingProcess.StartInfo.FileName.ToLower.EndsWith("youtube-dl.exe") Then  'http://stackoverflow.com/questions/28804169/how-to-capture-console-output-with-the-exact-same-timing-using-youtube-dl
-                If textOutputt.Contains("[download]") And (textOutputt.Contains("% of ") And textOutputt.Contains(" ETA ") Or textOutputt.Contains(" at ")) Then
+                If OUTPUT_TEXT.Contains("[download]") And (OUTPUT_TEXT.Contains("% of ") And OUTPUT_TEXT.Contains(" ETA ") Or OUTPUT_TEXT.Contains(" at ")) Then
                         If sendingProcess.StartInfo.Verb <> "STATE_OK" Then
                             sendingProcess.StartInfo.Verb = "STATE_OK"
                             Lista_Procesos_Reproduccion.Add(sendingProcess.Id & ":")
                         End If
                         Dim TrimmedLine As String = "Desconocido"
 
-                    If textOutputt.Contains("% of ") And textOutputt.Contains(" ETA ") Then
+                    If OUTPUT_TEXT.Contains("% of ") And OUTPUT_TEXT.Contains(" ETA ") Then
                         ' Take the same sample line. Cutting after the first "%" and then after
                         ' the last space gives "45.3%".
-                        TrimmedLine = textOutputt.Remove(textOutputt.IndexOf("%") + 1)
+                        TrimmedLine = OUTPUT_TEXT.Remove(OUTPUT_TEXT.IndexOf("%") + 1)
                         TrimmedLine = TrimmedLine.Remove(0, TrimmedLine.LastIndexOf(" ") + 1)
                     End If
-                    If textOutputt.Contains(" at ") Then
+                    If OUTPUT_TEXT.Contains(" at ") Then
                         ' This runs after the percentage branch and replaces its result whenever "
                         ' at " is present. Take the line "[download]  45.3% of 10.00MiB at
                         ' 1.00MiB/s ETA 00:05". Cutting after "] " and before the last " at "
                         ' leaves " 45.3% of 10.00MiB".
-                        TrimmedLine = textOutputt.Remove(0, textOutputt.IndexOf("]") + 2)
+                        TrimmedLine = OUTPUT_TEXT.Remove(0, OUTPUT_TEXT.IndexOf("]") + 2)
                         TrimmedLine = TrimmedLine.Remove(TrimmedLine.LastIndexOf(" at "))
                     End If
 
@@ -157,31 +156,31 @@ Partial Public Class Inicio
                 ' 9 is the length of "to 'file:". The path runs up to the last single quote, so
                 ' "... to 'file:C:\v\a.mp4':" gives "C:\v\a.mp4". It is passed as the third
                 ' argument, with empty progress.
-                If textOutputt.Contains("Output") And textOutputt.Contains(", to 'file:") Then
-                    Dim TrimmedLine As String = textOutputt.Remove(0, textOutputt.IndexOf("to 'file:") + 9)
+                If OUTPUT_TEXT.Contains("Output") And OUTPUT_TEXT.Contains(", to 'file:") Then
+                    Dim TrimmedLine As String = OUTPUT_TEXT.Remove(0, OUTPUT_TEXT.IndexOf("to 'file:") + 9)
                     TrimmedLine = TrimmedLine.Remove(TrimmedLine.LastIndexOf("'"))
                     ActualizarItemDescarga(sendingProcess.Id, "", TrimmedLine)
                 End If
-                If textOutputt.Contains("frame=") And textOutputt.Contains("fps=") And textOutputt.Contains("size=") And textOutputt.Contains("time=") Then
+                If OUTPUT_TEXT.Contains("frame=") And OUTPUT_TEXT.Contains("fps=") And OUTPUT_TEXT.Contains("size=") And OUTPUT_TEXT.Contains("time=") Then
                     ' 5 is the length of "time=". "frame= 100 fps=25 size= 1024kB time=00:00:04.00
                     ' bitrate=..." gives "00:00:04.00".
-                    Dim TrimmedLine As String = textOutputt.Remove(0, textOutputt.IndexOf("time=") + 5)
+                    Dim TrimmedLine As String = OUTPUT_TEXT.Remove(0, OUTPUT_TEXT.IndexOf("time=") + 5)
                     TrimmedLine = TrimmedLine.Remove(TrimmedLine.IndexOf(" "))
                     ActualizarItemDescarga(sendingProcess.Id, TrimmedLine)
                 End If
-                If textOutputt.Contains("[ffmpeg]") And textOutputt.Contains(" into """) Then
+                If OUTPUT_TEXT.Contains("[ffmpeg]") And OUTPUT_TEXT.Contains(" into """) Then
                     ' 7 is the length of the space, "into", the space and the double quote. The
                     ' path ends at the last double quote.
-                    Dim TrimmedLine As String = textOutputt.Remove(0, textOutputt.IndexOf(" into """) + 7)
+                    Dim TrimmedLine As String = OUTPUT_TEXT.Remove(0, OUTPUT_TEXT.IndexOf(" into """) + 7)
                     TrimmedLine = TrimmedLine.Remove(TrimmedLine.LastIndexOf(""""c))
                     ActualizarItemDescarga(sendingProcess.Id, "", TrimmedLine)
                 End If
-                If textOutputt.Contains("Destination:") Then
+                If OUTPUT_TEXT.Contains("Destination:") Then
                     ' 13 skips "Destination:" plus the space after it.
-                    Dim TrimmedLine As String = textOutputt.Remove(0, textOutputt.IndexOf("Destination:") + 13)
+                    Dim TrimmedLine As String = OUTPUT_TEXT.Remove(0, OUTPUT_TEXT.IndexOf("Destination:") + 13)
                     ActualizarItemDescarga(sendingProcess.Id, "", TrimmedLine)
                 End If
-                If textOutputt.Contains("has already been downloaded") Then
+                If OUTPUT_TEXT.Contains("has already been downloaded") Then
                     toolstrip3.Visible = False
 
                     Requisador_Descarga_YouTube.Stop()
@@ -197,9 +196,9 @@ Partial Public Class Inicio
                 End If
             End If
             If sendingProcess.StartInfo.FileName.ToLower.EndsWith("node.exe") Then 'TORRENTS
-                If textOutputt.Contains("FULL_PATH_PELLAREL_OUTPUT://") Then
+                If OUTPUT_TEXT.Contains("FULL_PATH_PELLAREL_OUTPUT://") Then
                     If sendingProcess.StartInfo.Verb <> "TITLE_OK" Then
-                        Dim TrimmedLine As String = textOutputt.Remove(0, textOutputt.IndexOf("://") + 3)
+                        Dim TrimmedLine As String = OUTPUT_TEXT.Remove(0, OUTPUT_TEXT.IndexOf("://") + 3)
                         ruta_guardado_actual = TrimmedLine
                         sendingProcess.StartInfo.Verb = "TITLE_OK"
                     End If
@@ -208,12 +207,12 @@ Partial Public Class Inicio
                 ' "[1m", up to the escape character just before the next "[". The -1 drops that
                 ' escape character. If no FULL_PATH_PELLAREL_OUTPUT line came first, the title falls
                 ' back to "Peerflix Torrent".
-                If textOutputt.Contains("[33minfo") And textOutputt.Contains("[32mdownloaded") Then
+                If OUTPUT_TEXT.Contains("[33minfo") And OUTPUT_TEXT.Contains("[32mdownloaded") Then
                     If sendingProcess.StartInfo.Verb <> "TITLE_OK" Then
                         sendingProcess.StartInfo.Verb = "TITLE_OK"
                         ruta_guardado_actual = "Peerflix Torrent"
                     End If
-                    Dim TrimmedLine As String = textOutputt.Remove(0, textOutputt.IndexOf("[32mdownloaded"))
+                    Dim TrimmedLine As String = OUTPUT_TEXT.Remove(0, OUTPUT_TEXT.IndexOf("[32mdownloaded"))
                     TrimmedLine = TrimmedLine.Remove(0, TrimmedLine.IndexOf("[1m") + 3)
                     TrimmedLine = TrimmedLine.Remove(TrimmedLine.IndexOf("[") - 1)
                     ActualizarItemDescarga(sendingProcess.Id, TrimmedLine)
@@ -403,7 +402,7 @@ Partial Public Class Inicio
     ''' </summary>
     Public Function EspaciarImagen_A_Derecha(ByVal ImagenOriginal As Bitmap, ByVal Espaciado As Integer) As Bitmap
         Dim imagen As Bitmap = ImagenOriginal
-        Dim imagen_modificada As New Bitmap(imagen.Width + Espaciado, imagen.Height * 1)
+        Dim imagen_modificada As New Bitmap(imagen.Width + Espaciado, imagen.Height)
 
         Dim g As Graphics = Graphics.FromImage(imagen_modificada)
         g.DrawImage(imagen, 0, 0, imagen_modificada.Width - Espaciado, imagen_modificada.Height) 'Dibujamos la imagen original dejando el espacio a la derecha
@@ -466,10 +465,10 @@ Partial Public Class Inicio
 
         Else
             Dim di As New DirectoryInfo(Ruta)
-            Dim carpetas As FileInfo()
+            Dim archivos As FileInfo()
             Dim directorios As DirectoryInfo()
 
-            carpetas = di.GetFiles()
+            archivos = di.GetFiles()
             directorios = di.GetDirectories()
             Dim lista_creada As String = "#EXTM3U" + vbNewLine
             For Each dri As DirectoryInfo In directorios
@@ -487,7 +486,7 @@ Partial Public Class Inicio
                 End If
             Next
 
-            For Each fi As FileInfo In carpetas
+            For Each fi As FileInfo In archivos
                 Application.DoEvents()
                 ' This test is case-sensitive, so a ".M3U" file is not listed as a playlist.
                 If fi.Name.EndsWith(".m3u") Or fi.Name.EndsWith(".m3u8") Then
@@ -569,13 +568,13 @@ Partial Public Class Inicio
 
         Me.Descargador_HTML.Headers.Add("Content-Type: application/x-www-form-urlencoded")
         Me.Descargador_HTML.Encoding = System.Text.Encoding.UTF8
-        Dim mensaje As Task(Of String) = Me.Descargador_HTML.UploadStringTaskAsync(URL, POST)
+        Dim TareaSubida As Task(Of String) = Me.Descargador_HTML.UploadStringTaskAsync(URL, POST)
         ' This pumps the message loop until the upload finishes, so other UI events can run in the
         ' middle of this call.
-        While mensaje IsNot Nothing AndAlso Not mensaje.IsCompleted
+        While TareaSubida IsNot Nothing AndAlso Not TareaSubida.IsCompleted
             Application.DoEvents()
         End While
-        Return mensaje.Result
+        Return TareaSubida.Result
 
     End Function
 

@@ -36,10 +36,10 @@ Partial Public Class Inicio
         End If
         'FIN COMPROBACION DE PATH LOCAL
 
-        Dim tipo_conexion_orden_obtiene_qualities As String = Leer_Settings_THREADSAFE("Archivos/Opciones.PELLAREL", "GLOBAL_PLAYBACK_QUALITY")
+        Dim calidad_reproduccion As String = Leer_Settings_THREADSAFE("Archivos/Opciones.PELLAREL", "GLOBAL_PLAYBACK_QUALITY")
         ' The playback setting is used for REPRODUCCION modes and the download setting for
         ' DESCARGA modes.
-        Dim tipo_conexion_orden_descarga_qualities As String = Leer_Settings_THREADSAFE("Archivos/Opciones.PELLAREL", "GLOBAL_DOWNLOAD_QUALITY")
+        Dim calidad_descarga As String = Leer_Settings_THREADSAFE("Archivos/Opciones.PELLAREL", "GLOBAL_DOWNLOAD_QUALITY")
         Dim tipo_conexion_final As String = "REPRODUCCION_MIXTA"
 
         'GENERAMOS LA VARIABLE DE TIPO DE CONEXIÓN
@@ -84,7 +84,7 @@ Partial Public Class Inicio
             ' "NOT_SELECTED" means no quality has been chosen yet. Local files set "best" earlier
             ' and never reach this prompt.
             If Calidad_Actual_YouTubeDL = "NOT_SELECTED" Then
-                ConfigurarCalidadYouTubeDL(url_a_reproducir, tipo_conexion_orden_obtiene_qualities)
+                ConfigurarCalidadYouTubeDL(url_a_reproducir, calidad_reproduccion)
             End If
 
             LanzarReproductor(ultimo_item_lista_clickeado.text, url_a_reproducir, False, True, True, False, False)
@@ -93,7 +93,7 @@ Partial Public Class Inicio
             If Calidad_Actual_Livestreamer = "NOT_SELECTED" Then
                 ' An "ERROR" result from the quality dialog cancels the task and launches nothing.
                 ' The youtube-dl quality calls are not checked this way.
-                If ConfigurarCalidadLivestreamer(url_a_reproducir, tipo_conexion_orden_descarga_qualities) = "ERROR" Then
+                If ConfigurarCalidadLivestreamer(url_a_reproducir, calidad_descarga) = "ERROR" Then
                     Cancelar_Tarea_THREADSAFE()
                     Return
                 End If
@@ -103,11 +103,11 @@ Partial Public Class Inicio
 
             LanzarDescargaLivestreamer(ultimo_item_lista_clickeado.text, url_a_reproducir)
         ElseIf tipo_conexion_final = "DESCARGA_YTDL" Then
-            'COMPROBAMOS CALIDAD GRABADA/PREDETERMINADA EN LIVESTREAMER, de no estar el código continuará, si está, configurará
+            'COMPROBAMOS CALIDAD GRABADA/PREDETERMINADA EN YOUTUBE-DL, de no estar el código continuará, si está, configurará
             If Calidad_Actual_YouTubeDL = "NOT_SELECTED" Then
-                ConfigurarCalidadYouTubeDL(url_a_reproducir, tipo_conexion_orden_descarga_qualities)
+                ConfigurarCalidadYouTubeDL(url_a_reproducir, calidad_descarga)
             End If
-            'FIN COMPROBACION DE CALIDAD GRABADA/PREDETERMINADA EN LIVESTREAMER
+            'FIN COMPROBACION DE CALIDAD GRABADA/PREDETERMINADA EN YOUTUBE-DL
 
             LanzarDescargaYouTubeDL(ultimo_item_lista_clickeado.text, url_a_reproducir)
         Else
@@ -119,7 +119,7 @@ Partial Public Class Inicio
                 'comprobador de calidad pre-seteada en livestreamer.
                 If tipo_conexion_final = "REPRODUCCION_MIXTA" Then
                     If Calidad_Actual_Livestreamer = "NOT_SELECTED" Then
-                        If ConfigurarCalidadLivestreamer(url_a_reproducir, tipo_conexion_orden_obtiene_qualities) = "ERROR" Then
+                        If ConfigurarCalidadLivestreamer(url_a_reproducir, calidad_reproduccion) = "ERROR" Then
                             Cancelar_Tarea_THREADSAFE()
                             Return
                         End If
@@ -128,7 +128,7 @@ Partial Public Class Inicio
                 End If
                 If tipo_conexion_final = "DESCARGA_MIXTA" Then
                     If Calidad_Actual_Livestreamer = "NOT_SELECTED" Then
-                        If ConfigurarCalidadLivestreamer(url_a_reproducir, tipo_conexion_orden_descarga_qualities) = "ERROR" Then
+                        If ConfigurarCalidadLivestreamer(url_a_reproducir, calidad_descarga) = "ERROR" Then
                             Cancelar_Tarea_THREADSAFE()
                             Return
                         End If
@@ -140,7 +140,7 @@ Partial Public Class Inicio
                 If tipo_conexion_final = "REPRODUCCION_MIXTA" Then
                     'comprobador de calidad pre-seteada en youtubedl
                     If Calidad_Actual_YouTubeDL = "NOT_SELECTED" Then
-                        ConfigurarCalidadYouTubeDL(url_a_reproducir, tipo_conexion_orden_obtiene_qualities)
+                        ConfigurarCalidadYouTubeDL(url_a_reproducir, calidad_reproduccion)
                     End If
                     'fin comprobador
                     LanzarReproductor(ultimo_item_lista_clickeado.text, url_a_reproducir, False, True, True, False, False)
@@ -148,7 +148,7 @@ Partial Public Class Inicio
                 If tipo_conexion_final = "DESCARGA_MIXTA" Then
                     'comprobador de calidad pre-seteada en youtubedl
                     If Calidad_Actual_YouTubeDL = "NOT_SELECTED" Then
-                        ConfigurarCalidadYouTubeDL(url_a_reproducir, tipo_conexion_orden_descarga_qualities)
+                        ConfigurarCalidadYouTubeDL(url_a_reproducir, calidad_descarga)
                     End If
                     'fin comprobador
                     LanzarDescargaYouTubeDL(ultimo_item_lista_clickeado.text, url_a_reproducir)
@@ -207,7 +207,7 @@ Partial Public Class Inicio
         Dim btn As New Button
         btn.Name = "ANCLAJE_" & Nombre
 
-        btn.Image = (Imagen)
+        btn.Image = Imagen
         btn.TextAlign = Button8.TextAlign
         btn.ImageAlign = Button8.ImageAlign
         btn.FlatStyle = Button8.FlatStyle

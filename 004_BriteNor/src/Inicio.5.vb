@@ -67,12 +67,12 @@ Partial Public Class Inicio
                 Argumentos = Argumentos & " " & "--loop=force"
             End If
         End If
-        Dim Screens__ As Screen() = Screen.AllScreens
-        Dim current__ As Screen = Screen.FromControl(Me)
+        Dim pantallas As Screen() = Screen.AllScreens
+        Dim pantalla_actual As Screen = Screen.FromControl(Me)
         ' This is the index of the screen that shows this form, passed to --screen. It is -1 if
         ' the screen is not in the list.
-        Dim indice_Screen__ = Array.IndexOf(Screens__, current__)
-        Argumentos = Argumentos & " " & "--screen=" & indice_Screen__
+        Dim indice_pantalla = Array.IndexOf(pantallas, pantalla_actual)
+        Argumentos = Argumentos & " " & "--screen=" & indice_pantalla
         Argumentos = Argumentos & " " & "--ytdl-format=" & Calidad_Actual_YouTubeDL
         Argumentos = Argumentos & " " & "--ytdl-raw-options=no-cache-dir="
         Argumentos = Argumentos & " " & "--keep-open=yes"
@@ -157,7 +157,7 @@ Partial Public Class Inicio
         If Leer_Settings(Ruta_Archivo_Config, "OSD_VISUAL_STYLE") = "BottomBar" Then OSD_VISUAL_STYLE = "bottombar"
         If Leer_Settings(Ruta_Archivo_Config, "OSD_VISUAL_STYLE") = "TopBar" Then OSD_VISUAL_STYLE = "topbar"
         Argumentos = Argumentos & " " & "--script-opts=osc-seekbarstyle=slider,osc-scalewindowed=" & OSD_SCALE_SIZE & ",osc-scalefullscreen=" & OSD_SCALE_SIZE & ",osc-scaleforcedwindow=" & OSD_SCALE_SIZE & ",osc-vidscale=no,osc-layout=" & OSD_VISUAL_STYLE & ",osc-visibility=" & OSD_VISIBILITY & ",osc-boxalpha=" & OSD_TRANSPARENCY
-        Argumentos = Argumentos & "" & ",osc-deadzonesize=0,osc-hidetimeout=2000,osc-minmousemove=0"
+        Argumentos = Argumentos & ",osc-deadzonesize=0,osc-hidetimeout=2000,osc-minmousemove=0"
         Argumentos = Argumentos & " " & "--title='MPV - " & Titulo & "'"
         Argumentos = Argumentos & " " & "--geometry=50%x50%+50%+50%"
         Argumentos = Argumentos & " " & "--force-window=yes"
@@ -171,12 +171,12 @@ Partial Public Class Inicio
         Return Argumentos
     End Function
 
-    Function ObtenerColorOpuesto(ByVal color__1 As Color) As Color
+    Function ObtenerColorOpuesto(ByVal Color_Fondo As Color) As Color
         Dim d As Double
         Dim valorExtra As Integer = 0
         ' This is one minus the YIQ luminance, scaled to 0–1. White (255,255,255) gives 0, so the
         ' text is black. Black gives 1, so the text is white.
-        d = 1 - (0.299 * color__1.R + 0.587 * color__1.G + 0.114 * color__1.B) / 255
+        d = 1 - (0.299 * Color_Fondo.R + 0.587 * Color_Fondo.G + 0.114 * Color_Fondo.B) / 255
         If d < 0.5 Then
             ' Elija colores YIQ para determinar qué color de texto se usará sobre el fondo sólido
             valorExtra = 0 ' El texto será negro
