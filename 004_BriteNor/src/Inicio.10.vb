@@ -33,7 +33,6 @@ Partial Public Class Inicio
 
         '----------------
 
-        Dim URL_ORIGINAL As String = URL
         Livestreamer = New Process
         Livestreamer.StartInfo.CreateNoWindow = True
         Livestreamer.EnableRaisingEvents = True
@@ -107,7 +106,7 @@ Partial Public Class Inicio
             '--------
 
             Dim LISTA_MUXED As String = ""
-            Dim LISTA_VIDEOONLY As String = ""
+            Dim LISTA_AUDIOONLY As String = ""
 
             Dim TEXTBOX_TMP As New TextBox
 
@@ -144,7 +143,7 @@ Partial Public Class Inicio
                         If Linea.ToLower.Contains("audio only") Then
 
                             Linea = Linea.Replace("audio only", "")
-                            LISTA_VIDEOONLY += Linea & vbNewLine
+                            LISTA_AUDIOONLY += Linea & vbNewLine
 
                         Else
 
@@ -168,7 +167,7 @@ Partial Public Class Inicio
 
             If String.IsNullOrWhiteSpace(LISTA_MUXED) Then
 
-                LISTA_MUXED = LISTA_VIDEOONLY
+                LISTA_MUXED = LISTA_AUDIOONLY
 
             End If
 

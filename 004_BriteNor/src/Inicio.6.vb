@@ -39,23 +39,6 @@ Partial Public Class Inicio
     Public Function LogoResize(Imagen_Original As Image, Alto As Integer, Ancho As Integer, EspaciadoMargenDerecho As Integer) As Image
         Dim Sol1Height As Integer
         Dim Sol1Width As Integer
-        Dim OScale As Single
-        Dim Scale As Single
-        Dim BordeHeight As Single
-        Dim OriginalW As Integer
-        Dim OriginalH As Integer
-        OriginalW = Imagen_Original.Width
-        OriginalH = Imagen_Original.Height
-        OScale = 0
-        Scale = 0
-        BordeHeight = 0
-        Scale = Size.Width / OriginalW
-        BordeHeight = Size.Height / OriginalH
-        If (BordeHeight < Scale) Then
-            OScale = BordeHeight
-        Else
-            OScale = Scale
-        End If
         Sol1Height = Alto
         Sol1Width = (Sol1Height / Imagen_Original.Height) * Imagen_Original.Width
         If (Sol1Width > Ancho) Then
@@ -97,15 +80,12 @@ Partial Public Class Inicio
             Dim AltoBMP_x As Integer = TextRenderer.MeasureText(Texto_x, Fuente_x).Height
             Dim IMAGEN_A_CREAR_x As New Bitmap(AnchoBMP_x, AltoBMP_x)
             Dim GRAFICOS_x As Graphics = Graphics.FromImage(IMAGEN_A_CREAR_x)
-            Dim TIPOLETRA_x As Font
-            Dim COLOR_FUENTE_x As Color = New Color
             Dim PUNTO_INICIAL_x As New Point(0, 0)
             Dim PINCEL_x As SolidBrush
             Dim PINCEL2_x As SolidBrush
             PINCEL_x = New SolidBrush(ColorTexto_x)
             PINCEL2_x = New SolidBrush(ColorFondo_x) ' El color de fondo de la imagen
 
-            TIPOLETRA_x = Fuente_x
             GRAFICOS_x.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
             GRAFICOS_x.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
             GRAFICOS_x.FillRectangle(PINCEL2_x, 0, 0, AnchoBMP_x, AltoBMP_x)
@@ -177,7 +157,7 @@ Partial Public Class Inicio
                                             Contenido = ""
                                             For Each Linea_Actual In Control.items
                                                 If Linea_Actual.tostring.StartsWith(Nombre & "=") Then
-                                                    Contenido = Linea_Actual.tostring.tostring
+                                                    Contenido = Linea_Actual.tostring
                                                     Valor_Encontrado = Contenido.Remove(0, Contenido.IndexOf("=") + 1)
                                                 End If
                                             Next
@@ -413,16 +393,16 @@ Partial Public Class Inicio
                 EPG_Parseado_x = ""
 
                 Dim NOMBRE_CANAL_x As String = LAST_INDENTIFICADOR_EPG
-                Dim XML_EPG_DownloadX As String = File.ReadAllText(EPGSavePath)
-                If XML_EPG_DownloadX.Contains(">" & NOMBRE_CANAL_x & "</display-name>") Then
-                    XML_EPG_DownloadX = XML_EPG_DownloadX.Remove(XML_EPG_DownloadX.IndexOf(">" & NOMBRE_CANAL_x & "</display-name>"))
+                Dim Texto_EPG As String = File.ReadAllText(EPGSavePath)
+                If Texto_EPG.Contains(">" & NOMBRE_CANAL_x & "</display-name>") Then
+                    Texto_EPG = Texto_EPG.Remove(Texto_EPG.IndexOf(">" & NOMBRE_CANAL_x & "</display-name>"))
                     ' The 13 skips the length of `<channel id="`. This relies on the id being
                     ' double-quoted and on the display-name sitting inside that same channel
                     ' element. Without a match, the stored identifier is used as the channel id
                     ' unchanged.
-                    XML_EPG_DownloadX = XML_EPG_DownloadX.Remove(0, XML_EPG_DownloadX.LastIndexOf("<channel id=") + 13)
-                    XML_EPG_DownloadX = XML_EPG_DownloadX.Remove(XML_EPG_DownloadX.IndexOf(""""))
-                    NOMBRE_CANAL_x = XML_EPG_DownloadX
+                    Texto_EPG = Texto_EPG.Remove(0, Texto_EPG.LastIndexOf("<channel id=") + 13)
+                    Texto_EPG = Texto_EPG.Remove(Texto_EPG.IndexOf(""""))
+                    NOMBRE_CANAL_x = Texto_EPG
                 End If
 
                 XML_Reader.Close()
@@ -430,19 +410,19 @@ Partial Public Class Inicio
                 XML_Reader.XmlResolver = Nothing
                 XML_Reader.Settings.IgnoreWhitespace = True
                 XML_Reader.Settings.CheckCharacters = False
-                Dim ContadorTiemposX As Integer
-                ContadorTiemposX = 0
+                Dim Programas_Encontrados As Integer
+                Programas_Encontrados = 0
                 Dim TiempoInicio_Millis As String
                 TiempoInicio_Millis = Nothing
                 Dim TiempoInicio As DateTime = Nothing
                 Dim TiempoInicio_PROGRAMA_ACTUAL_x As DateTime
 
-                Dim RomperControlx As Boolean
-                RomperControlx = False
+                Dim Lectura_Terminada As Boolean
+                Lectura_Terminada = False
                 ' ReadOuterXml leaves the reader on the node after the programme, which may be the
                 ' next programme; the loop then looks at that node before reading on.
                 Dim Nodo_Ya_Leido As Boolean = False
-                While (Nodo_Ya_Leido OrElse XML_Reader.Read()) And RomperControlx = False
+                While (Nodo_Ya_Leido OrElse XML_Reader.Read()) And Lectura_Terminada = False
                     Nodo_Ya_Leido = False
                     If XML_Reader.name = "programme" Then
 
@@ -450,9 +430,9 @@ Partial Public Class Inicio
                         If Not String.IsNullOrEmpty(Attr_Channel) Then
                             If Attr_Channel = NOMBRE_CANAL_x Then
                                 ' Until the first hit, the reference is reset to now (truncated to
-                                ' whole seconds) on every programme and shifted again at 421, so
+                                ' whole seconds) on every programme and shifted again below, so
                                 ' the shift never accumulates.
-                                If ContadorTiemposX = 0 Then
+                                If Programas_Encontrados = 0 Then
                                     TiempoInicio_Millis = DateTime.Now.ToString("yyyyMMddHHmmss")
                                     TiempoInicio = DateTime.ParseExact(TiempoInicio_Millis, "yyyyMMddHHmmss",
                                     System.Globalization.CultureInfo.InvariantCulture)
@@ -473,7 +453,7 @@ Partial Public Class Inicio
                                 DIFERENCIA_TIMEZONES_LOCAL = TimeZoneInfo.Local.GetUtcOffset(DateTime.UtcNow).TotalHours
                                 Dim DIFERENCIA_TIMEZONES_PARA_AGREGAR_A_TIEMPOS As String = CDbl(DIFERENCIA_TIMEZONES_LOCAL) - CDbl(TimeZone)
                                 DIFERENCIA_TIMEZONES_LOCAL = CDbl(TimeZone) - CDbl(DIFERENCIA_TIMEZONES_LOCAL)
-                                If ContadorTiemposX = 0 Then
+                                If Programas_Encontrados = 0 Then
                                     TiempoInicio = TiempoInicio.AddHours(DIFERENCIA_TIMEZONES_LOCAL) 'Agrega información de zona horaria dependiendo el "start"
                                 End If
 
@@ -485,7 +465,7 @@ Partial Public Class Inicio
                                 System.Globalization.CultureInfo.InvariantCulture)
 
                                 If TIEMPO_ENTRE_TIEMPOS(TiempoInicio, TiempoInicio_PROGRAMA_ACTUAL_x, TiempoFin_PROGRAMA_ACTUAL_x) = True Then
-                                    ContadorTiemposX = ContadorTiemposX + 1
+                                    Programas_Encontrados = Programas_Encontrados + 1
 
                                     Dim PROGRAMA_ACTUAL_x, Titulo_x, Descripcion_x, Estado_x As String
                                     PROGRAMA_ACTUAL_x = ""
@@ -494,18 +474,18 @@ Partial Public Class Inicio
                                     Estado_x = ""
                                     ' ReadOuterXml moves the reader past the whole programme
                                     ' element, so its title and desc are read from this copy.
-                                    PROGRAMA_ACTUAL_x = XML_Reader.ReadOuterXml.ToString
+                                    PROGRAMA_ACTUAL_x = XML_Reader.ReadOuterXml
                                     Nodo_Ya_Leido = True
                                     Titulo_x = LeerValor_ArbolitoXML(PROGRAMA_ACTUAL_x, "title")
                                     Descripcion_x = LeerValor_ArbolitoXML(PROGRAMA_ACTUAL_x, "desc")
 
-                                    If ContadorTiemposX = 1 Then
+                                    If Programas_Encontrados = 1 Then
                                         Estado_x = "Ahora: (" & TiempoInicio_PROGRAMA_ACTUAL_x.AddHours(DIFERENCIA_TIMEZONES_PARA_AGREGAR_A_TIEMPOS).ToString("HH:mm") & " - " & TiempoFin_PROGRAMA_ACTUAL_x.AddHours(DIFERENCIA_TIMEZONES_PARA_AGREGAR_A_TIEMPOS).ToString("HH:mm") & ")"
                                     End If
-                                    If ContadorTiemposX = 2 Then
+                                    If Programas_Encontrados = 2 Then
                                         Estado_x = "Despues: (" & TiempoInicio_PROGRAMA_ACTUAL_x.AddHours(DIFERENCIA_TIMEZONES_PARA_AGREGAR_A_TIEMPOS).ToString("HH:mm") & " - " & TiempoFin_PROGRAMA_ACTUAL_x.AddHours(DIFERENCIA_TIMEZONES_PARA_AGREGAR_A_TIEMPOS).ToString("HH:mm") & ")"
                                     End If
-                                    If ContadorTiemposX = 3 Then
+                                    If Programas_Encontrados = 3 Then
                                         Estado_x = "Mas tarde: (" & TiempoInicio_PROGRAMA_ACTUAL_x.AddHours(DIFERENCIA_TIMEZONES_PARA_AGREGAR_A_TIEMPOS).ToString("HH:mm") & " - " & TiempoFin_PROGRAMA_ACTUAL_x.AddHours(DIFERENCIA_TIMEZONES_PARA_AGREGAR_A_TIEMPOS).ToString("HH:mm") & ")"
                                     End If
 
@@ -514,10 +494,10 @@ Partial Public Class Inicio
                                     ' programme's stop. The next hit must therefore come later in
                                     ' the file and start no later than that second; a gap between
                                     ' programmes ends the list early.
-                                    If ContadorTiemposX < 3 Then
+                                    If Programas_Encontrados < 3 Then
                                         TiempoInicio = TiempoFin_PROGRAMA_ACTUAL_x.AddSeconds(1)
                                     Else
-                                        RomperControlx = True
+                                        Lectura_Terminada = True
                                     End If
 
                                 End If
@@ -613,11 +593,11 @@ Partial Public Class Inicio
     ''' killed. With Esperar, WaitForExit has no timeout, and exceptions from Kill are not caught.
     ''' </summary>
     Function Finalizar_EXE_Especifico(Proceso_SIN_EXTENCION As String, Esperar As Boolean)
-        For Each itemizado In Process.GetProcesses
-            If itemizado.ProcessName = Proceso_SIN_EXTENCION Then
-                itemizado.Kill()
+        For Each Proceso In Process.GetProcesses
+            If Proceso.ProcessName = Proceso_SIN_EXTENCION Then
+                Proceso.Kill()
                 If Esperar = True Then
-                    itemizado.WaitForExit()
+                    Proceso.WaitForExit()
                 End If
             End If
         Next
@@ -625,8 +605,6 @@ Partial Public Class Inicio
 
     Function Finalizar_Todos_Los_EXE(Ruta As String, Esperar As Boolean)
         Dim di As New IO.DirectoryInfo(Ruta)
-        Dim INDICE_ULTIMA_BARRA As Integer
-        INDICE_ULTIMA_BARRA = Ruta.LastIndexOf(IO.Path.DirectorySeparatorChar)
         If di.Exists Then
 
             ' Every .exe under Ruta, subfolders included, is matched to running processes by file
@@ -641,11 +619,11 @@ Partial Public Class Inicio
                 ' is skipped, so the running program is not killed.
                 If Not file.Name.ToLower.Contains(EXECUTABLE_SIN_RUTA.ToLower) Then
 
-                    For Each itemizado In Process.GetProcesses
-                        If itemizado.ProcessName = file.Name.Remove(file.Name.LastIndexOf(".")) Then
-                            itemizado.Kill()
+                    For Each Proceso In Process.GetProcesses
+                        If Proceso.ProcessName = file.Name.Remove(file.Name.LastIndexOf(".")) Then
+                            Proceso.Kill()
                             If Esperar = True Then
-                                itemizado.WaitForExit()
+                                Proceso.WaitForExit()
                             End If
                         End If
                     Next

@@ -14,10 +14,9 @@ Partial Public Class Inicio
 
 #Region "Cosas de texto"
     Public Function Desbloquear_Todos_Los_EXE(ruta As String)
-        Dim ArchivosaBorrar As New DirectoryInfo(ruta)
-        Dim Last_Slash_index As Integer = ruta.LastIndexOf(IO.Path.DirectorySeparatorChar)
-        If ArchivosaBorrar.Exists Then
-            For Each file As System.IO.FileInfo In ArchivosaBorrar.GetFiles("*", SearchOption.AllDirectories).Where(Function(f) f.Extension.ToLower = ".exe")
+        Dim Carpeta As New DirectoryInfo(ruta)
+        If Carpeta.Exists Then
+            For Each file As System.IO.FileInfo In Carpeta.GetFiles("*", SearchOption.AllDirectories).Where(Function(f) f.Extension.ToLower = ".exe")
                 ' Exe files whose name contains this application's file name, without its
                 ' extension and ignoring case, are left blocked.
                 Dim EXE_NAME As String = Application.ExecutablePath.Remove(0, Application.ExecutablePath.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
@@ -61,13 +60,13 @@ Partial Public Class Inicio
         ' Otherwise it keeps a fixed 274-pixel width.
         If Me.Width < 800 Then
             modo_inmersivo_activado = True
-            Panel1.Size = New Point(Me.ClientRectangle.Width / 1, Me.ClientRectangle.Height)
+            Panel1.Size = New Point(Me.ClientRectangle.Width, Me.ClientRectangle.Height)
         Else
             modo_inmersivo_activado = False
             Panel1.Size = New Point(274, Me.ClientRectangle.Height)
         End If
         TextBox1.BackColor = Color.White
-        TextBox1.Location = New Point(0 + Label4.Width, 0)
+        TextBox1.Location = New Point(Label4.Width, 0)
         Dim margin_left As Integer = 5
         ' The box spans from Label4's right edge to Button1, minus a 5-pixel margin. With Button1
         ' at X=300 and Label4 40 wide, it is 255 wide at X=45 and centered vertically in Panel2.
@@ -120,11 +119,11 @@ Partial Public Class Inicio
             Next
             Label14.Hide()
             Dim Forzar_Ocultar_Resultados As Boolean = False
-            Dim SoloUnEsdpacio_NUNCA_USAR_DOS_TABS_SEGUIDOS As Boolean = False
+            Dim Habia_Item_Sin_Resultados As Boolean = False
             For index As Integer = 0 To VisorListasPublico.Controls.Count - 1
                 'En vez de buscar por el numero de items, buscamos por nombre. NO QUITAR ESPACIO.
                 If VisorListasPublico.Controls(index).Text = "No se encontraron resultados" Then
-                    SoloUnEsdpacio_NUNCA_USAR_DOS_TABS_SEGUIDOS = True
+                    Habia_Item_Sin_Resultados = True
                     ' The "no results" item is removed unless the current history URL is a full
                     ' search, where it stays.
                     If Obtener_URL_Historial(False).Contains("[PELLAREL_LIST_SELECTED_FULLSEARCH]") = False Then
@@ -143,7 +142,7 @@ Partial Public Class Inicio
                 If VisorListasPublico.Controls.Count > 0 Then
                     ' Adds the "no results" item when every item is hidden. The exception is when
                     ' one already existed and was kept.
-                    If Not (SoloUnEsdpacio_NUNCA_USAR_DOS_TABS_SEGUIDOS And Not Forzar_Ocultar_Resultados) Then
+                    If Not (Habia_Item_Sin_Resultados And Not Forzar_Ocultar_Resultados) Then
                         AgregarItem_ListaActual("No se encontraron resultados", "PELLAREL_NULL", CrearImageText(WebUtility.HtmlDecode("&#xE000;"), COLOR_ICONOS_GENERICOS, 100), Nothing, Nothing, Nothing, Nothing, Nothing)
                     End If
                 End If
@@ -423,29 +422,29 @@ Partial Public Class Inicio
                     ' b", "0: a".
                     For index = Historial_Navegacion.Items.Count - 1 To 0 Step -1
                         If index <> Historial_Navegacion.Items.Count - 1 Then
-                            Dim CachedString As String = Historial_Navegacion.Items(index)
-                            CachedString = CachedString.Remove(CachedString.IndexOf(",PELLAREL_HISTORY_URL://"))
-                            CachedString = index & ": " & CachedString
-                            Lista_Historial_localstring &= CachedString & vbCrLf
+                            Dim Linea_Historial As String = Historial_Navegacion.Items(index)
+                            Linea_Historial = Linea_Historial.Remove(Linea_Historial.IndexOf(",PELLAREL_HISTORY_URL://"))
+                            Linea_Historial = index & ": " & Linea_Historial
+                            Lista_Historial_localstring &= Linea_Historial & vbCrLf
                         End If
                     Next
                     ' Strips the final character, which is the line feed of the last vbCrLf.
                     Lista_Historial_localstring = Lista_Historial_localstring.Remove(Lista_Historial_localstring.Length - 1)
                     If String.IsNullOrEmpty(Lista_Historial_localstring) Then Exit Sub
-                    Dim Proccessing_Result As String = MenuAccionesSimples.AbrirInputBox("¿Donde volvemos?", Lista_Historial_localstring, Nothing, Me)
-                    If String.IsNullOrEmpty(Proccessing_Result) = False Then
+                    Dim Entrada_Elegida As String = MenuAccionesSimples.AbrirInputBox("¿Donde volvemos?", Lista_Historial_localstring, Nothing, Me)
+                    If String.IsNullOrEmpty(Entrada_Elegida) = False Then
                         ' The number before ": " is the history index. With "1: b", entries are
                         ' removed until the count is 1, so the chosen entry goes too before it is
                         ' opened again below.
-                        Dim ProccessingResult_Index_Object As String = Proccessing_Result.Remove(Proccessing_Result.IndexOf(": "))
-                        Dim ProccessingResult_URL_Object As String = Historial_Navegacion.Items(ProccessingResult_Index_Object)
+                        Dim Indice_Elegido As String = Entrada_Elegida.Remove(Entrada_Elegida.IndexOf(": "))
+                        Dim Entrada_Historial_Elegida As String = Historial_Navegacion.Items(Indice_Elegido)
                         For index = 0 To Historial_Navegacion.Items.Count - 1
-                            If index = ProccessingResult_Index_Object Then
-                                Do Until Historial_Navegacion.Items.Count = ProccessingResult_Index_Object
+                            If index = Indice_Elegido Then
+                                Do Until Historial_Navegacion.Items.Count = Indice_Elegido
                                     Historial_Navegacion.Items.RemoveAt(Historial_Navegacion.Items.Count - 1)
                                 Loop
-                                Dim ITEM_NAME As String = Proccessing_Result.Remove(0, Proccessing_Result.IndexOf(": ") + 2)
-                                Dim ITEM_URL As String = ProccessingResult_URL_Object.Remove(0, ProccessingResult_URL_Object.IndexOf(",PELLAREL_HISTORY_URL://") + ",PELLAREL_HISTORY_URL://".Length)
+                                Dim ITEM_NAME As String = Entrada_Elegida.Remove(0, Entrada_Elegida.IndexOf(": ") + 2)
+                                Dim ITEM_URL As String = Entrada_Historial_Elegida.Remove(0, Entrada_Historial_Elegida.IndexOf(",PELLAREL_HISTORY_URL://") + ",PELLAREL_HISTORY_URL://".Length)
                                 ItemLista_Fake_Click_THREADSAFE(ITEM_NAME, ITEM_URL, New MouseEventArgs(Windows.Forms.MouseButtons.Left, 0, 0, 0, 0))
                                 Exit For
                             End If
@@ -478,14 +477,14 @@ Partial Public Class Inicio
             Dim Nombre_Lista_GoBack As String = Nombre_Lista.Remove(0, Nombre_Lista.LastIndexOf("/") + 1)
             Nombre_Lista_GoBack = Nombre_Lista_GoBack.Remove(Nombre_Lista_GoBack.LastIndexOf("."))
             Nombre_Lista_GoBack = Nombre_Lista_GoBack.Remove(Nombre_Lista_GoBack.LastIndexOf(".m3u"))
-            Dim Validador_Lista_x2 As String = File.ReadAllText(Obtener_PELLAREL_TMP_LIST_ACTUAL, System.Text.Encoding.UTF8)
-            If String.IsNullOrEmpty(Validador_Lista_x2) Then
-                Validador_Lista_x2 = ""
+            Dim Contenido_Lista As String = File.ReadAllText(Obtener_PELLAREL_TMP_LIST_ACTUAL, System.Text.Encoding.UTF8)
+            If String.IsNullOrEmpty(Contenido_Lista) Then
+                Contenido_Lista = ""
             End If
             ' A download counts as a playlist only if it contains "#EXTM3U", ignoring case.
             ' Otherwise an error item and a retry item pointing to the current history URL are
             ' shown.
-            If Validador_Lista_x2.ToUpper.Contains("#EXTM3U") = False Then
+            If Contenido_Lista.ToUpper.Contains("#EXTM3U") = False Then
                 VisorListasPublico.Controls.Clear()
                 AgregarItem_ListaActual("Error al obtener la lista remota", "PELLAREL_NULL", CrearImageText(WebUtility.HtmlDecode("&#xE002;"), COLOR_ICONOS_GENERICOS, 100), Nothing, Nothing, Nothing, Nothing, Nothing)
                 AgregarItem_ListaActual("¿Reintentar?", Obtener_URL_Historial(True), CrearImageText(WebUtility.HtmlDecode("&#xE5D5;"), COLOR_ICONOS_GENERICOS, 100), Nothing, Nothing, Nothing, Nothing, Nothing)

@@ -81,13 +81,13 @@ Partial Public Class Inicio
             Archivo_Leido = ""
         End If
 
-        Dim Log_Busqueda As New TextBox
-        Log_Busqueda.Text = Archivo_Leido
+        Dim Lineas_Archivo As New TextBox
+        Lineas_Archivo.Text = Archivo_Leido
 
         Dim Retornar As String = ""
-        For i As Integer = 0 To Log_Busqueda.Lines.Count - 1
-            If Log_Busqueda.Lines(i).StartsWith(Nombre & "=") Then
-                Retornar = Log_Busqueda.Lines(i)
+        For i As Integer = 0 To Lineas_Archivo.Lines.Count - 1
+            If Lineas_Archivo.Lines(i).StartsWith(Nombre & "=") Then
+                Retornar = Lineas_Archivo.Lines(i)
                 Retornar = Retornar.Remove(0, Retornar.IndexOf(Nombre & "=") + (Nombre & "=").Length)
             End If
         Next
@@ -268,17 +268,6 @@ Partial Public Class Inicio
 
         Dim sourcewidth As Integer = Imagen_Original.Width
         Dim sourceheight As Integer = Imagen_Original.Height
-        Dim ratio As Single = 0
-        Dim ratiow As Single = 0
-        Dim ratiop As Single = 0
-        ratiow = CSng(Size.Width / sourcewidth)
-        ratiop = CSng(Size.Height / sourceheight)
-
-        If ratiop < ratiow Then
-            ratio = ratiop
-        Else
-            ratio = ratiow
-        End If
 
         Dim Ancho_Final As Integer = SIZE_MAXIMO_ESPERADO
         Dim Alto_Final As Integer = SIZE_MAXIMO_ESPERADO
@@ -511,9 +500,9 @@ Partial Public Class Inicio
                 ' An entry whose name leads outside Carpeta_Salida is skipped.
                 If Not destinationPath.StartsWith(Carpeta_Completa) Then Continue For
 
-                Dim Carpetita As String = Path.GetDirectoryName(destinationPath)
-                If Not Directory.Exists(Carpetita) Then
-                    Directory.CreateDirectory(Carpetita)
+                Dim Carpeta_Destino As String = Path.GetDirectoryName(destinationPath)
+                If Not Directory.Exists(Carpeta_Destino) Then
+                    Directory.CreateDirectory(Carpeta_Destino)
                 End If
 
 
@@ -526,8 +515,6 @@ Partial Public Class Inicio
     End Function
     Sub LanzarPeerflix(Titulo As String, URL As String, DOWNLOAD_ONLY As Boolean)
         On Error Resume Next
-        Dim Url_Prueba As String = URL
-        Url_Prueba = Limpiar_Manejo_Interno_De_String(Url_Prueba, True)
         'Destruir y crear instancia del reproductor.
         Livestreamer = New Process
         Livestreamer.StartInfo.UseShellExecute = True
@@ -538,14 +525,14 @@ Partial Public Class Inicio
 
         Livestreamer.StartInfo.Arguments &= " """ & URL.Replace("""", "%22") & """"
         Dim Preguntar_Guardado As Boolean = False
-        Using FolderDialogThing As New FolderSelectDialog
-            With FolderDialogThing
+        Using Dialogo_Carpeta As New FolderSelectDialog
+            With Dialogo_Carpeta
                 .Title = "¿Donde lo guardamos?"
             End With
-            Dim Estado_Folder_Selection = FolderDialogThing.ShowDialog(Me)
-            If Estado_Folder_Selection = Windows.Forms.DialogResult.OK And Not String.IsNullOrEmpty(FolderDialogThing.FolderName) Then
+            Dim Estado_Folder_Selection = Dialogo_Carpeta.ShowDialog(Me)
+            If Estado_Folder_Selection = Windows.Forms.DialogResult.OK And Not String.IsNullOrEmpty(Dialogo_Carpeta.FolderName) Then
                 ruta_guardado_actual = "CALDIFEROS_UMAKATRON_PORTATIL"
-                Livestreamer.StartInfo.Arguments &= " -f """ & FolderDialogThing.FolderName & """"
+                Livestreamer.StartInfo.Arguments &= " -f """ & Dialogo_Carpeta.FolderName & """"
             Else
                 Preguntar_Guardado = True
                 Exit Sub

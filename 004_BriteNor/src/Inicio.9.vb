@@ -37,8 +37,8 @@ Partial Public Class Inicio
 
         If appended_parameters.Contains("|") Then
             appended_parameters = appended_parameters.Remove(0, appended_parameters.IndexOf("|"))
-            Dim enhorabuena As String() = appended_parameters.Split({"|"}, StringSplitOptions.None)
-            For Each Instance In enhorabuena ' BUCLE de parámetros
+            Dim Parametros As String() = appended_parameters.Split({"|"}, StringSplitOptions.None)
+            For Each Instance In Parametros ' BUCLE de parámetros
                 If Not String.IsNullOrEmpty(Instance) Then
                     parameters_includehost &= " --http-header " & Chr(34) & Instance & Chr(34)
                     URL = URL.Replace("|" & Instance, "")
@@ -59,9 +59,9 @@ Partial Public Class Inicio
         Dim data_requerida_livestreamer_RAM_LIMIT = Leer_Settings("Archivos/Opciones.PELLAREL", "LIVESTREAMER_RAM_LIMIT")
         If data_requerida_livestreamer_RAM_LIMIT.StartsWith("1/") Then
             ' Tiene el formato 1/X
-            Dim paso_1 = data_requerida_livestreamer_RAM_LIMIT.Remove(0, 2)
-            Dim paso_2 As String = My.Computer.Info.TotalPhysicalMemory / 1024 / 1024
-            data_requerida_livestreamer_RAM_LIMIT = Math.Round(paso_2 / paso_1)
+            Dim Divisor_RAM = data_requerida_livestreamer_RAM_LIMIT.Remove(0, 2)
+            Dim RAM_Total_MB As String = My.Computer.Info.TotalPhysicalMemory / 1024 / 1024
+            data_requerida_livestreamer_RAM_LIMIT = Math.Round(RAM_Total_MB / Divisor_RAM)
         Else
             ' Dado a que TIENE QUE SER UN NATURAL (paso el RoundString) tengo que comprobarlo.
             If Not IsNumeric(data_requerida_livestreamer_RAM_LIMIT) Then
@@ -167,8 +167,8 @@ Partial Public Class Inicio
         Dim appended_parameters As String = URL
         If appended_parameters.Contains("|") Then
             appended_parameters = appended_parameters.Remove(0, appended_parameters.IndexOf("|"))
-            Dim enhorabuena As String() = appended_parameters.Split({"|"}, StringSplitOptions.None)
-            For Each Instance In enhorabuena ' BUCLE de parámetros
+            Dim Parametros As String() = appended_parameters.Split({"|"}, StringSplitOptions.None)
+            For Each Instance In Parametros ' BUCLE de parámetros
                 If Not String.IsNullOrEmpty(Instance) Then
                     URL = URL.Replace("|" & Instance, "")
                     Instance = Replace(Instance, "=", ":", 1, 1)
@@ -240,8 +240,8 @@ Partial Public Class Inicio
 
         If appended_parameters.Contains("|") Then
             appended_parameters = appended_parameters.Remove(0, appended_parameters.IndexOf("|"))
-            Dim enhorabuena As String() = appended_parameters.Split({"|"}, StringSplitOptions.None)
-            For Each Instance In enhorabuena ' BUCLE de parámetros
+            Dim Parametros As String() = appended_parameters.Split({"|"}, StringSplitOptions.None)
+            For Each Instance In Parametros ' BUCLE de parámetros
                 If Not String.IsNullOrEmpty(Instance) Then
                     parameters_includehost &= " --http-header " & Chr(34) & Instance & Chr(34)
                     URL = URL.Replace("|" & Instance, "")
@@ -347,8 +347,8 @@ Partial Public Class Inicio
 
         If appended_parameters.Contains("|") Then
             appended_parameters = appended_parameters.Remove(0, appended_parameters.IndexOf("|"))
-            Dim enhorabuena As String() = appended_parameters.Split({"|"}, StringSplitOptions.None)
-            For Each Instance In enhorabuena ' BUCLE de parámetros
+            Dim Parametros As String() = appended_parameters.Split({"|"}, StringSplitOptions.None)
+            For Each Instance In Parametros ' BUCLE de parámetros
                 If Not String.IsNullOrEmpty(Instance) Then
                     parameters_includehost &= " --http-header " & Chr(34) & Instance & Chr(34)
                     URL = URL.Replace("|" & Instance, "")
