@@ -392,17 +392,17 @@ Partial Public Class Inicio
 
             'Instalar plugins
 
-            Dim Missing_Plugins As String() = IO.Directory.GetFiles(url_trabajo_app & "/Plugins/", "PELLAREL_PLUGIN_*", IO.SearchOption.TopDirectoryOnly)
+            Dim Plugins_Sueltos As String() = IO.Directory.GetFiles(url_trabajo_app & "/Plugins/", "PELLAREL_PLUGIN_*", IO.SearchOption.TopDirectoryOnly)
 
             ' Loose PELLAREL_PLUGIN_ files in the Plugins root are moved into their folders first, so
             ' the listing below sees them.
-            For Each Archivo In Missing_Plugins
+            For Each Archivo In Plugins_Sueltos
                 Instalar_Plugin(Archivo, False)
             Next
 
-            Dim listateporal As String = "#EXTM3U" & Chr(13) & Chr(10)
+            Dim lista_temporal As String = "#EXTM3U" & Chr(13) & Chr(10)
 
-            Dim TXT As String = Leer_Settings_THREADSAFE("Archivos/" & "Opciones.PELLAREL", "MOSTRAR_PLUGINS_OCULTOS")
+            Dim Mostrar_Ocultos As String = Leer_Settings_THREADSAFE("Archivos/" & "Opciones.PELLAREL", "MOSTRAR_PLUGINS_OCULTOS")
 
             Dim PluginsINSTALADOS As String() = IO.Directory.GetDirectories(url_trabajo_app & "/Plugins/", "*", IO.SearchOption.TopDirectoryOnly)
 
@@ -424,7 +424,7 @@ Partial Public Class Inicio
                     Dim NOMBRE_DIRECTORIO As String = Plugin.Remove(0, Plugin.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
 
                     Dim Plugin_Detectado As String = ""
-                    Dim Plugin_LastWriteCache As String = Plugin & "/PLUGIN_NAME.txt"
+                    Dim Plugin_NameCache As String = Plugin & "/PLUGIN_NAME.txt"
                     Dim Plugin_LastWriteUTC As String = Plugin & "/PLUGIN_LASTWRITE.txt"
 
                     Dim LastWriteUTC As String = LeerSiExiste(Plugin_LastWriteUTC)
@@ -433,17 +433,17 @@ Partial Public Class Inicio
                     ' longer matches the stored one. Replacing the plugin file therefore forces
                     ' one new helper query.
                     If Object.Equals(IO.File.GetLastWriteTimeUtc(RutaEjecutable).ToString, LastWriteUTC) = False Then
-                        BorrarSiExiste(Plugin_LastWriteCache)
+                        BorrarSiExiste(Plugin_NameCache)
                         IO.File.WriteAllText(Plugin_LastWriteUTC, IO.File.GetLastWriteTimeUtc(RutaEjecutable), Encoding.UTF8)
                     End If
 
-                    If IO.File.Exists(Plugin_LastWriteCache) Then
-                        Plugin_Detectado = IO.File.ReadAllText(Plugin_LastWriteCache, Encoding.UTF8)
+                    If IO.File.Exists(Plugin_NameCache) Then
+                        Plugin_Detectado = IO.File.ReadAllText(Plugin_NameCache, Encoding.UTF8)
                     Else
                         Plugin_Detectado = IniciarPluginsParserOutput(RutaEjecutable, "GET_CURRENT_PELLAREL_PLUGIN_NAME")
                         ' The name is cached even when it is empty, so a plugin that reports no
                         ' name stays unnamed until its executable changes.
-                        IO.File.WriteAllText(Plugin_LastWriteCache, Plugin_Detectado, Encoding.UTF8)
+                        IO.File.WriteAllText(Plugin_NameCache, Plugin_Detectado, Encoding.UTF8)
                         ' The wait returns as soon as the name line arrives, so the helper may
                         ' still be running. It is ended here.
                         PLUGINS_PARSER_PROCESS.Kill()
@@ -452,15 +452,15 @@ Partial Public Class Inicio
 
                     If String.IsNullOrEmpty(Plugin_Detectado) = False Then
                         Dim NOMBRE_CORTO = "PELLAREL_PLUGIN_" & NOMBRE_DIRECTORIO
-                        listateporal &= "#EXTINF:-1 tvg-logo=" & Chr(34) & "PELLAREL_INTERNAL_LOGO://Picturebox15" & Chr(34) & "," & Plugin_Detectado & vbCrLf & NOMBRE_CORTO & "://INICIO://SAFE" & vbCrLf
+                        lista_temporal &= "#EXTINF:-1 tvg-logo=" & Chr(34) & "PELLAREL_INTERNAL_LOGO://Picturebox15" & Chr(34) & "," & Plugin_Detectado & vbCrLf & NOMBRE_CORTO & "://INICIO://SAFE" & vbCrLf
                     Else
                         ' Plugins without a name are listed, with another logo and an " (OCULTO)"
                         ' suffix, only when MOSTRAR_PLUGINS_OCULTOS is "Habilitado".
-                        If TXT = "Habilitado" Then
+                        If Mostrar_Ocultos = "Habilitado" Then
                             Plugin_Detectado = (NOMBRE_DIRECTORIO & " (OCULTO)")
                             Plugin_Detectado = Plugin_Detectado.Replace("_", " ")
                             Dim NOMBRE_CORTO = "PELLAREL_PLUGIN_" & NOMBRE_DIRECTORIO
-                            listateporal &= "#EXTINF:-1 tvg-logo=" & Chr(34) & "PELLAREL_INTERNAL_LOGO://Picturebox17" & Chr(34) & "," & Plugin_Detectado & vbCrLf & NOMBRE_CORTO & "://INICIO://SAFE" & vbCrLf
+                            lista_temporal &= "#EXTINF:-1 tvg-logo=" & Chr(34) & "PELLAREL_INTERNAL_LOGO://Picturebox17" & Chr(34) & "," & Plugin_Detectado & vbCrLf & NOMBRE_CORTO & "://INICIO://SAFE" & vbCrLf
                         End If
                     End If
 
@@ -472,7 +472,7 @@ Partial Public Class Inicio
 
             Dim FicheroTemporal As String = Obtener_PELLAREL_TMP_LIST_ACTUAL()
 
-            IO.File.WriteAllText(FicheroTemporal, listateporal, Encoding.UTF8)
+            IO.File.WriteAllText(FicheroTemporal, lista_temporal, Encoding.UTF8)
 
             BW_CargarCodigo_Lista.RunWorkerAsync(FicheroTemporal)
             Exit Sub

@@ -76,12 +76,12 @@ Partial Public Class Inicio
 
     Private Sub Requisador_VisorEstadoPlugins_Tick(sender As Object, e As EventArgs) Handles Requisador_VisorEstadoPlugins.Tick
         On Error Resume Next
-        Dim Contenido_Cache_Plugins$ = DEVOLUCION_PLUGINS_PARSER_STATUS
+        Dim Estado_Plugins$ = DEVOLUCION_PLUGINS_PARSER_STATUS
         ' An empty or unset status shows a placeholder instead of a blank label.
-        If String.IsNullOrEmpty(Contenido_Cache_Plugins) Then
+        If String.IsNullOrEmpty(Estado_Plugins) Then
             toolstriplabel5.Text = "Cargando Plugin"
         Else
-            toolstriplabel5.Text = Contenido_Cache_Plugins
+            toolstriplabel5.Text = Estado_Plugins
         End If
     End Sub
 
@@ -101,14 +101,14 @@ Partial Public Class Inicio
                 Proceso_Madre.Dispose()
                 If EstadoCMD_PADRE = True Then
                     ' Everything after the first colon is the console PID list.
-                    Dim Id_procesos_consola_cacher = CadenaProcesos.Remove(0, CadenaProcesos.IndexOf(":") + 1)
-                    If Id_procesos_consola_cacher.Contains(",") = True Then
-                        Dim Arreglo_Procesos_CMD = Id_procesos_consola_cacher.Split(New String() {","}, StringSplitOptions.None)
+                    Dim Id_procesos_consola = CadenaProcesos.Remove(0, CadenaProcesos.IndexOf(":") + 1)
+                    If Id_procesos_consola.Contains(",") = True Then
+                        Dim Arreglo_Procesos_CMD = Id_procesos_consola.Split(New String() {","}, StringSplitOptions.None)
                         For Each ProcesoConsola In Arreglo_Procesos_CMD
                             CERRAR_PROCESO_SAFE_CTRL_C_BYPID(ProcesoConsola)
                         Next
                     Else
-                        CERRAR_PROCESO_SAFE_CTRL_C_BYPID(Id_procesos_consola_cacher)
+                        CERRAR_PROCESO_SAFE_CTRL_C_BYPID(Id_procesos_consola)
                     End If
                     Lista_Procesos_Reproduccion.Remove(CadenaProcesos)
                 End If
@@ -170,7 +170,7 @@ Partial Public Class Inicio
         If UltimoEstado_Mouse_BarraNavegacion = "adentro" Or UltimoEstado_Mouse_BarraNavegacion = "scroll" Then
             ' BarraNavegacion_Abierta stops ShowScrollBar from being called on every tick.
             If Panel3.VerticalScroll.Visible = True And BarraNavegacion_Abierta = False Then
-                ShowScrollBar(Panel3.Handle, 1, True)
+                ShowScrollBar(Panel3.Handle, ScrollBarDirection.SB_VERT, True)
                 BarraNavegacion_Abierta = True
             End If
         End If
@@ -178,7 +178,7 @@ Partial Public Class Inicio
         If UltimoEstado_Mouse_BarraNavegacion = "afuera" Then
             If UltimoEstado_BarraNavegacion_Timeout >= TiempoLimiteMenu Then
                 If Panel3.VerticalScroll.Visible = True And BarraNavegacion_Abierta = True Then
-                    ShowScrollBar(Panel3.Handle, 1, False)
+                    ShowScrollBar(Panel3.Handle, ScrollBarDirection.SB_VERT, False)
                     BarraNavegacion_Abierta = False
                 End If
             End If
@@ -245,18 +245,18 @@ Partial Public Class Inicio
         ' Shift+Enter searches the navigation bar, Alt+Enter runs a full search, and plain Enter
         ' clicks Button1. Shift+Alt+Enter runs both searches.
         If e.KeyCode = Keys.Enter Then
-            Dim Solo_Shift As Boolean = False
+            Dim Con_Modificador As Boolean = False
             If e.Shift = True Then
-                Solo_Shift = True
+                Con_Modificador = True
                 BUSCAR_EN_BARRA_NAVEGACION()
                 e.Handled = True
             End If
             If e.Alt = True Then
-                Solo_Shift = True
+                Con_Modificador = True
                 FullSearchBTN_Click(Nothing, Nothing)
                 e.Handled = True
             End If
-            If Solo_Shift = False Then
+            If Con_Modificador = False Then
                 Button1.Focus()
                 Button1.PerformClick()
                 e.Handled = True
@@ -402,22 +402,22 @@ Partial Public Class Inicio
         NuevaPestaña.BringToFront()
         ULTIMA_PESTAÑA_CLICKEADA = Nuevo_Boton_Pestaña
 
-        Dim NuevoRTVVISOR As New PELLAREL_FlowPanel
-        NuevoRTVVISOR.Tag = New ListBox
-        NuevoRTVVISOR.Visible = False
-        NuevoRTVVISOR.Dock = DockStyle.Fill
-        NuevoRTVVISOR.AutoScroll = True
-        NuevoRTVVISOR.BackgroundImage = VisorListasPublico.BackgroundImage
-        NuevoRTVVISOR.BackgroundImageLayout = VisorListasPublico.BackgroundImageLayout
-        NuevoRTVVISOR.BackColor = VisorListasPublico.BackColor
+        Dim NuevoVisor As New PELLAREL_FlowPanel
+        NuevoVisor.Tag = New ListBox
+        NuevoVisor.Visible = False
+        NuevoVisor.Dock = DockStyle.Fill
+        NuevoVisor.AutoScroll = True
+        NuevoVisor.BackgroundImage = VisorListasPublico.BackgroundImage
+        NuevoVisor.BackgroundImageLayout = VisorListasPublico.BackgroundImageLayout
+        NuevoVisor.BackColor = VisorListasPublico.BackColor
         ' The counter only goes up in this code, so closing tabs never leads to a reused key. The
         ' tab's Tag, its viewer's Name and its history ListBox's Name share this value, and
         ' Controls.Find uses it to switch and close tabs.
         NUMERO_INALTERABLE_PESTAÑAS_CREADAS += 1
-        NuevoRTVVISOR.Name = NUMERO_INALTERABLE_PESTAÑAS_CREADAS
+        NuevoVisor.Name = NUMERO_INALTERABLE_PESTAÑAS_CREADAS
         NuevaPestaña.Tag = NUMERO_INALTERABLE_PESTAÑAS_CREADAS
-        Panel4.Controls.Add(NuevoRTVVISOR)
-        VisorListasPublico = NuevoRTVVISOR
+        Panel4.Controls.Add(NuevoVisor)
+        VisorListasPublico = NuevoVisor
         Definir_Estilo_Items()
         VisorListasPublico.Show()
         VisorListasPublico.BringToFront()
@@ -436,10 +436,10 @@ Partial Public Class Inicio
         On Error Resume Next
         VisorListasPublico.Focus()
         ' All tabs are 150 px wide, so any tab's width serves as the scroll step.
-        Dim ancho_panel7% = Panel7.Controls(1).ClientSize.Width
+        Dim ancho_pestaña% = Panel7.Controls(1).ClientSize.Width
         ' This branch runs only when Left is negative. The strip shifts right by one tab and is
         ' clamped at 0. For example, -200 becomes -50, and -100 becomes 0.
-        If ancho_panel7 > Panel7.Left + Panel7.Controls(1).ClientSize.Width Then
+        If ancho_pestaña > Panel7.Left + Panel7.Controls(1).ClientSize.Width Then
             Panel7.Left += Panel7.Controls(1).ClientSize.Width
             If Panel7.Left > 0 Then Panel7.Left = 0
         Else
@@ -453,19 +453,19 @@ Partial Public Class Inicio
 
         VisorListasPublico.Focus()
         ' The usable width between the two scroll buttons.
-        Dim centro_maximo_del_espacio_boton8_boton9$ = Button11.Location.X - Button10.Location.X - Button11.ClientSize.Width
-        Dim posicion_del_ultimo_elemento_en_panel6$ = Panel7.ClientSize.Width + Panel7.Left
+        Dim espacio_entre_boton10_boton11$ = Button11.Location.X - Button10.Location.X - Button11.ClientSize.Width
+        Dim posicion_del_ultimo_elemento_en_panel7$ = Panel7.ClientSize.Width + Panel7.Left
         ' Scrolling happens only while the strip's right edge lies past that space.
-        If CInt(posicion_del_ultimo_elemento_en_panel6) > CInt(centro_maximo_del_espacio_boton8_boton9) Then
+        If CInt(posicion_del_ultimo_elemento_en_panel7) > CInt(espacio_entre_boton10_boton11) Then
             ' Undocking lets Left be changed, and the minimum height keeps the strip as tall as
             ' Panel6.
             Panel7.Dock = DockStyle.None
             Panel7.MinimumSize = New Point(0, Panel6.Height)
-            Dim espacio_real_restante_menos_execeso_del_ultimo_elemento% = posicion_del_ultimo_elemento_en_panel6 - centro_maximo_del_espacio_boton8_boton9
-            Dim el_width_del_ultimo_elemento% = Panel7.Controls(1).ClientSize.Width
+            Dim espacio_real_restante_menos_execeso_del_ultimo_elemento% = posicion_del_ultimo_elemento_en_panel7 - espacio_entre_boton10_boton11
+            Dim ancho_pestaña% = Panel7.Controls(1).ClientSize.Width
             ' The strip moves by the overflow or by one tab, whichever is smaller. With a 600 px
             ' space and a 700 px right edge, it moves 100 px and the last tab ends flush.
-            If espacio_real_restante_menos_execeso_del_ultimo_elemento < el_width_del_ultimo_elemento Then
+            If espacio_real_restante_menos_execeso_del_ultimo_elemento < ancho_pestaña Then
                 Panel7.Left -= espacio_real_restante_menos_execeso_del_ultimo_elemento
             Else
                 Panel7.Left -= Panel7.Controls(1).ClientSize.Width

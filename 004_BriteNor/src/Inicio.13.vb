@@ -8,7 +8,6 @@ Imports System.Text
 Imports System.Threading
 Imports System.Text.Encoding
 Imports System.Security.Cryptography
-Imports ColorPickerPro
 Imports System.IO.Compression
 Imports System.Net.Sockets
 Imports System.Web

@@ -47,12 +47,12 @@ Public Class PELLAREL_FlowPanel
             If BACKGROUNDIMAGE_STYLE = "SCALE" Then
                 If Me.BackgroundImage IsNot Nothing Then
                     ' Example: 800x600 image in a 400x400 client gives 400x300.
-                    Dim ReSiZe As Size = LogoResize_RETURNVALUESONLY(Inicio.VISORLISTASPUBLICO_BACKGROUNDIMAGE_ACTUAL, Me.ClientRectangle.Height, Me.ClientRectangle.Width, 0)
-                    Dim g As New Point
+                    Dim Tamaño_Escalado As Size = LogoResize_RETURNVALUESONLY(Inicio.VISORLISTASPUBLICO_BACKGROUNDIMAGE_ACTUAL, Me.ClientRectangle.Height, Me.ClientRectangle.Width, 0)
+                    Dim Posicion As New Point
                     ' Centring the 400x300 result in 400x400 gives X 0, Y 50.
-                    g.X = (Me.ClientRectangle.Width - ReSiZe.Width) / 2
-                    g.Y = (Me.ClientRectangle.Height - ReSiZe.Height) / 2
-                    e.Graphics.DrawImage(Inicio.VISORLISTASPUBLICO_BACKGROUNDIMAGE_ACTUAL, g.X, g.Y, ReSiZe.Width, ReSiZe.Height)
+                    Posicion.X = (Me.ClientRectangle.Width - Tamaño_Escalado.Width) / 2
+                    Posicion.Y = (Me.ClientRectangle.Height - Tamaño_Escalado.Height) / 2
+                    e.Graphics.DrawImage(Inicio.VISORLISTASPUBLICO_BACKGROUNDIMAGE_ACTUAL, Posicion.X, Posicion.Y, Tamaño_Escalado.Width, Tamaño_Escalado.Height)
                 End If
             End If
         Catch ex As Exception
@@ -63,20 +63,6 @@ Public Class PELLAREL_FlowPanel
     End Sub
 
     Function LogoResize_RETURNVALUESONLY(ByVal Imagen_Original As Drawing.Image, ByVal Alto As Integer, ByVal Ancho As Integer, ByVal EspaciadoMargenDerecho As Integer) As System.Drawing.Size
-        Dim Original_w As Integer = Imagen_Original.Width
-        Dim Original_h As Integer = Imagen_Original.Height
-        Dim Zoom As New Single
-        Dim ZoomImagen As New Single
-        Dim ZoomCalcWidth As New Single
-        Dim ZoomCalcHeight As New Single
-        ZoomCalcWidth = Me.Size.Width / Original_w
-        ZoomCalcHeight = Me.Size.Height / Original_h
-        If ZoomCalcHeight < ZoomCalcWidth Then
-            Zoom = ZoomCalcHeight
-        Else
-            Zoom = ZoomCalcWidth
-        End If
-
         ' Reajustar Ancho y Alto
         Dim Nuevo_Ancho As Integer
         Dim Nuevo_Alto As Integer
@@ -88,14 +74,7 @@ Public Class PELLAREL_FlowPanel
             Nuevo_Ancho = Ancho
             Nuevo_Alto = Nuevo_Ancho / Imagen_Original.Width * Imagen_Original.Height
         End If
-
-        Dim Espaciadoimage_layoutcentro_derecha As String = Ancho - Nuevo_Ancho
-        Dim Espaciadoimage_layoutcentro_abajo As String = Alto - Nuevo_Alto
-
-        Dim x2 As Integer = Nuevo_Ancho + EspaciadoMargenDerecho + CType(Espaciadoimage_layoutcentro_derecha, Double)
-        Dim y2 As Integer = Nuevo_Alto + CType(Espaciadoimage_layoutcentro_abajo, Double)
-        Dim NewSize As New Size(Nuevo_Ancho, Nuevo_Alto)
-        LogoResize_RETURNVALUESONLY = NewSize
+        LogoResize_RETURNVALUESONLY = New Size(Nuevo_Ancho, Nuevo_Alto)
     End Function
 
     Overrides ReadOnly Property LayoutEngine As System.Windows.Forms.Layout.LayoutEngine
@@ -117,18 +96,17 @@ Public Class PELLAREL_FlowPanel
                 Me.SuspendLayout()
                 ' Child positions already include the current left padding, so it is added back to
                 ' measure the free width.
-                Dim kl As Integer = Me.ClientRectangle.Width + Me.Padding.Left
-                Dim kl2 As Integer = 0
+                Dim AnchoDisponible As Integer = Me.ClientRectangle.Width + Me.Padding.Left
+                Dim BordeDerechoMaximo As Integer = 0
                 For I = 0 To Me.Controls.Count - 1
-                    Dim kl3 As Integer = Me.Controls(I).Location.X + Me.Controls(I).ClientRectangle.Width
-                    If (kl2 < kl3) Then
-                        kl2 = kl3
+                    Dim BordeDerecho As Integer = Me.Controls(I).Location.X + Me.Controls(I).ClientRectangle.Width
+                    If (BordeDerechoMaximo < BordeDerecho) Then
+                        BordeDerechoMaximo = BordeDerecho
                     Else
                         ' A right edge that stops growing marks the start of the second row; half
                         ' the first row's leftover width becomes the left padding.
-                        Dim CONTROLESJUNTOSWIDTH As Integer = (kl - kl2) / 2
-                        Dim MARGENPADDING As Integer = 20
-                        MARGENPADDING = Me.Controls(0).Margin.Left * I * 2
+                        Dim CONTROLESJUNTOSWIDTH As Integer = (AnchoDisponible - BordeDerechoMaximo) / 2
+                        Dim MARGENPADDING As Integer = Me.Controls(0).Margin.Left * I * 2
                         If Me.Padding.Left * 2 >= Me.Controls(0).ClientRectangle.Width + MARGENPADDING Then
                             'SI SOBRA ESPACIO DE MAS POR DONDE SE COLOCAN LOS CONTROLES
                             CONTROLESJUNTOSWIDTH = CONTROLESJUNTOSWIDTH - (Me.Controls(0).ClientRectangle.Width + MARGENPADDING)
